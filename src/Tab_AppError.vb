@@ -9,6 +9,7 @@ Public Class Tab_AppError
         Const d As String = "Function Tab_AppError.ErrRec_exists "
 
         Try
+            modDB.DB_Check_Init("ADRESSEN")
             ' Single quotes are doubled so the text stays one SQL string literal. For example,
             ' O'Brien becomes ErrText = 'O''Brien'.
             Dim sFilter As String =

@@ -1,0 +1,46 @@
+-- IxneLia: the tables of the ERP that the library reads and writes (MariaDB).
+-- One database holds all groups here; names and columns as in the code's SQL.
+
+-- Settings (DATEN, HWINI, ADRESSEN)
+CREATE TABLE IF NOT EXISTS Stdrdwerte (
+  feld VARCHAR(50) NOT NULL PRIMARY KEY,
+  typ VARCHAR(50) NOT NULL DEFAULT '',
+  Wert VARCHAR(250) NOT NULL DEFAULT ''
+);
+CREATE TABLE IF NOT EXISTS INI (
+  Grp VARCHAR(20) NOT NULL,
+  Var VARCHAR(50) NOT NULL,
+  Wert TEXT,
+  PRIMARY KEY (Grp, Var)
+);
+CREATE TABLE IF NOT EXISTS AppErrors (
+  ID INT AUTO_INCREMENT PRIMARY KEY,
+  ErrText TEXT
+);
+CREATE TABLE IF NOT EXISTS ff_ME (
+  DN_ME VARCHAR(4) NOT NULL PRIMARY KEY,
+  ME VARCHAR(4) NOT NULL DEFAULT ''
+);
+
+-- Logs (DATEN)
+CREATE TABLE IF NOT EXISTS Log (
+  PNGUID VARCHAR(50) NOT NULL PRIMARY KEY,
+  Version VARCHAR(20),
+  Vorgang VARCHAR(50),
+  StartDateTime DATETIME NULL,
+  PC VARCHAR(50),
+  Programmpfad VARCHAR(255),
+  Datenpfad VARCHAR(255),
+  PNBenutzer VARCHAR(50),
+  WinBenutzer VARCHAR(50),
+  EndeDateTime DATETIME NULL
+);
+CREATE TABLE IF NOT EXISTS LogU (
+  ID INT AUTO_INCREMENT PRIMARY KEY,
+  PNGUID VARCHAR(50),
+  DatumZeit DATETIME NULL,
+  Nr INT NOT NULL DEFAULT 0,
+  LogText TEXT,
+  Funktion VARCHAR(255),
+  kzError TINYINT(1) NOT NULL DEFAULT 0
+);
