@@ -158,8 +158,10 @@ Public Class Cmd08_CraftNote
     Public Function GetResponseText(response As WebResponse) As String
         Dim responseText As String = ""
         Try
-            Dim reader As New StreamReader(response.GetResponseStream())
-            responseText = reader.ReadToEnd()
+            ' The reader closes the response, so its connection is free for the next request.
+            Using reader As New StreamReader(response.GetResponseStream())
+                responseText = reader.ReadToEnd()
+            End Using
         Catch ex As WebException
         End Try
         Return responseText
