@@ -1041,7 +1041,7 @@ Public Class Cmd07_OMD
             ' RestSharp - https://restsharp.dev/getting-started/getting-started.html
 
             Dim client = New RestClient(sURL)
-            Dim request = New RestRequest(0, Method.GET)
+            Dim request = New RestRequest("", Method.GET)
             request.AddHeader("authorization", "Bearer " & mToken)
             request.AddHeader("cache-control", "no-cache")
             If Len(mConsumerID) Then
@@ -1259,7 +1259,7 @@ Public Class Cmd07_OMD
             System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
 
             Dim clientT = New RestClient(mLF.OMD_UrlToken)
-            Dim requestT = New RestRequest(1, Method.GET)
+            Dim requestT = New RestRequest("", Method.POST)
 
             requestT.AddHeader("cache-control", "no-cache")
             requestT.AddHeader("content-type", "application/x-www-form-urlencoded")
@@ -1321,7 +1321,7 @@ Public Class Cmd07_OMD
             System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12
 
             Dim clientT = New RestClient("https://api.distributors-network.com/omd/authentication/getAuthToken")
-            Dim requestT = New RestRequest(1, Method.GET)
+            Dim requestT = New RestRequest("", Method.POST)
 
             requestT.AddHeader("cache-control", "no-cache")
             requestT.AddHeader("content-type", "application/x-www-form-urlencoded")
@@ -1349,7 +1349,7 @@ Public Class Cmd07_OMD
 
 
                 Dim client = New RestClient(sUrl)
-                Dim request = New RestRequest(0, Method.GET)
+                Dim request = New RestRequest("", Method.GET)
                 request.AddHeader("authorization", "Bearer " & Token)
                 request.AddHeader("cache-control", "no-cache")
 

@@ -1116,7 +1116,7 @@ Public Class Cmd10_PDF
             Dim bError As Boolean = False
 
             If File_isExist(sZFile) Then File_Delete(sZFile)
-            If File_isExist(sZFile) = False Then bError = True
+            If File_isExist(sZFile) Then bError = True
 
 
             If bError = False Then

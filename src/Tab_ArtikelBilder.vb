@@ -16,6 +16,7 @@ Public Class Tab_ArtikelBilder
     Public Shared Function SetKzStandard(sIdentNr As String, iBildID As Integer) As Boolean
         SetKzStandard = False
         Try
+            modDB.DB_Check_Init("MATERIAL")
             ' Doubling single quotes lets the article number sit inside the single-quoted literal
             ' of the filter string.
             Dim sIdent As String = Replace(sIdentNr, "'", "''")

@@ -36,10 +36,10 @@ Public Class Tab_Bilder
                 Dim sDest As String = DB.ImagePath & DB.SubPath & DB.BildName & ".jpg"
 
 
-                BMP_FileVerkleinern(sQFilename, sDest, 640)
+                Cmd09_BMP.BMP_FileVerkleinern(sQFilename, sDest, 640)
 
                 Dim sTh As String = DB.ImagePath & DB.SubPath & DB.BildName & "_th.jpg"
-                BMP_FileVerkleinern(sQFilename, sTh, iThumpSize)
+                Cmd09_BMP.BMP_FileVerkleinern(sQFilename, sTh, iThumpSize)
 
                 DB.BildNameUser = sBildnameUser
 
@@ -155,7 +155,7 @@ Public Class Tab_Bilder
         Get
             Dim bAnswer As Boolean = False
             Try
-                bAnswer = File_isExist(FileFullNameTh)
+                bAnswer = modAf.File_isExist(FileFullNameTh)
             Catch ex As Exception
             End Try
             Return bAnswer
@@ -167,7 +167,7 @@ Public Class Tab_Bilder
         Get
             Dim bAnswer As Boolean = False
             Try
-                bAnswer = File_isExist(FileFullName)
+                bAnswer = modAf.File_isExist(FileFullName)
             Catch ex As Exception
             End Try
             Return bAnswer

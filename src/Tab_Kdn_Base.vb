@@ -103,7 +103,6 @@ Public MustInherit Class Tab_Kdn_Base
         Dim bSub As String = "Function Tab_Kdn.ReadByFilterAccess " & sFilter
         Dim cn As OleDbConnection
         Dim sSQL As String
-        Dim cmd As OleDbCommand
         Try
             ' NoMatch is set before anything can fail. A missing connection or any exception then
             ' leaves the result as "not found" rather than a stale match.
@@ -141,7 +140,6 @@ Public MustInherit Class Tab_Kdn_Base
         Dim bSub As String = "Function Tab_Kdn.Read "
         Dim cn As MySqlConnection
         Dim sSQL As String
-        Dim cmd As MySqlCommand
         Try
             ' Set first so that a missing connection or an exception makes the method return
             ' False.
@@ -276,7 +274,6 @@ Public MustInherit Class Tab_Kdn_Base
         Dim bRC As Boolean = False
         Dim cn As OleDbConnection
         Dim sSQL As String
-        Dim sCmd As OleDbCommand
         Try
             cn = dbAdressen.getConnOleDB
             If Not IsNothing(cn) Then
@@ -340,7 +337,6 @@ Public MustInherit Class Tab_Kdn_Base
         Dim bRC As Boolean = False
         Dim cn As MySqlConnection
         Dim sSQL As String
-        Dim sCmd As MySqlCommand
         Try
             cn = dbAdressen.getConnMySQL
             If Not IsNothing(cn) Then
@@ -418,7 +414,6 @@ Public MustInherit Class Tab_Kdn_Base
         Dim bSub As String = "Function Tab_Kdn.Update "
         Dim bRC As Boolean = False
         Dim cn As OleDbConnection
-        Dim sCmd As OleDbCommand
         Dim sSQL As String
         Try
             cn = dbAdressen.getConnOleDB
@@ -488,7 +483,6 @@ Public MustInherit Class Tab_Kdn_Base
         Dim bSub As String = "Function Tab_Kdn.Update "
         Dim bRC As Boolean = False
         Dim cn As MySqlConnection
-        Dim sCmd As MySqlCommand
         Dim sSQL As String
         Try
             cn = dbAdressen.getConnMySQL
@@ -574,7 +568,6 @@ Public MustInherit Class Tab_Kdn_Base
         Dim bSub As String = "Function Tab_Kdn.DeleteByFilterMySQL "
         Dim bRC As Boolean = False
         Dim cn As OleDbConnection
-        Dim sCmd As OleDbCommand
         Dim sSQL As String
         Try
             cn = dbAdressen.getConnOleDB
@@ -606,7 +599,6 @@ Public MustInherit Class Tab_Kdn_Base
         Dim bSub As String = "Function Tab_Kdn.DeleteByFilterAccess "
         Dim bRC As Boolean = False
         Dim cn As MySqlConnection
-        Dim sCmd As MySqlCommand
         Dim sSQL As String
         Try
             cn = dbAdressen.getConnMySQL

@@ -111,6 +111,11 @@ Public Module modAf
         If Len(s2) = 0 Then Return s1
         Return s1 & sSep & s2
     End Function
+    ''' <summary>An address block: the names, street and "PLZ Ort" that are not empty, one a line
+    ''' (CR+LF); "" when all are empty.</summary>
+    Public Function str_Adresse(sName1 As String, sName2 As String, sName3 As String, sStrasse As String, sPLZ As String, sOrt As String) As String
+        Return str_sNLs(str_sNLs(str_sNLs(str_sNLs(sName1, sName2), sName3), sStrasse), str_sTrenners(sPLZ, " ", sOrt))
+    End Function
     ''' <summary>Returns the front part of s (at most iLen characters, cut at a blank where one
     ''' lies in it) and leaves the rest in s.</summary>
     Public Function str_VorneTeilen(ByRef s As String, iLen As Integer) As String
@@ -340,5 +345,19 @@ Public Module modAf
             File_Delete(f)
         Next
     End Sub
+    ''' <summary>A new zip sFileZip (an old one is replaced) holding the file sFile under its name.
+    ''' False on error (reported).</summary>
+    Public Function zipCreate(sFileZip As String, sFile As String) As Boolean
+        Try
+            File_Delete(sFileZip)
+            Using zip As Compression.ZipArchive = Compression.ZipFile.Open(sFileZip, Compression.ZipArchiveMode.Create)
+                Compression.ZipFileExtensions.CreateEntryFromFile(zip, sFile, File_GetFileName(sFile))
+            End Using
+            Return True
+        Catch ex As Exception
+            msgError(ex, sFileZip)
+            Return False
+        End Try
+    End Function
 #End Region
 End Module

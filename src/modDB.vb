@@ -87,6 +87,23 @@ Public Module modDB
         Return "SELECT COUNT(*) FROM " & sTable & If(Len(sFilter) <> 0, " WHERE " & sFilter, "")
     End Function
 
+    ''' <summary>Rows of sTable matching sFilter ("" counts all), on either backend; 0 on error.</summary>
+    Public Function DB_GetCount(db As DB, sTable As String, sFilter As String) As Integer
+        Dim sSQL As String = SQL_getCountStr(sTable, sFilter)
+        Try
+            Using conn As DbConnection = If(db.IsMySQL, CType(db.getConnMySQL(), DbConnection), db.getConnOleDB())
+                conn.Open()
+                Using cmd As DbCommand = conn.CreateCommand()
+                    cmd.CommandText = sSQL
+                    Return c_int(cmd.ExecuteScalar())
+                End Using
+            End Using
+        Catch ex As Exception
+            msgError(ex, sSQL)
+        End Try
+        Return 0
+    End Function
+
     ''' <summary>The AutoNumber of the INSERT just run on this same open connection.</summary>
     Public Function OleDb_GetAutoID(conn As OleDbConnection) As Integer
         Using cmd As New OleDbCommand("SELECT @@IDENTITY", conn)

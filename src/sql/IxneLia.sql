@@ -1074,3 +1074,6 @@ CREATE TABLE IF NOT EXISTS LfZahlAuftragSepaPos (
   `Währung` VARCHAR(3) NOT NULL DEFAULT '',
   StatusInfo VARCHAR(120) NOT NULL DEFAULT ''
 );
+
+-- eTermin sync (issue 8): NULL in eTerminSyncMaster marks a local change waiting for export (Exp_Appointment selects "is Null")
+ALTER TABLE eTermin_Sync MODIFY eTerminSyncMaster VARCHAR(10) NULL;
