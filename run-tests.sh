@@ -19,7 +19,7 @@ mariadb -e "CREATE DATABASE IF NOT EXISTS ixnelia CHARACTER SET utf8mb4;
 mariadb ixnelia < src/sql/IxneLia.sql
 mkdir -p /tmp/ixnelia/temp /tmp/ixnelia/daten
 
-dotnet build IxneLia.sln -nologo -v q
+dotnet build IxneLia.sln -nologo -v q -clp:ErrorsOnly
 
 # the stand-in services the jobs talk to
 SVC=$(mktemp -d)

@@ -29,7 +29,8 @@ Module Program
         Dim callArgs(pars.Length - 1) As Object
         For i As Integer = 0 To pars.Length - 1
             Dim pt As Type = If(pars(i).ParameterType.IsByRef, pars(i).ParameterType.GetElementType(), pars(i).ParameterType)
-            callArgs(i) = If(i < values.Length, Convert.ChangeType(values(i), pt, CultureInfo.InvariantCulture), pars(i).DefaultValue)
+            callArgs(i) = If(i >= values.Length, pars(i).DefaultValue,
+                If(pt.IsEnum, [Enum].Parse(pt, values(i), True), Convert.ChangeType(values(i), pt, CultureInfo.InvariantCulture)))
         Next
         Dim result As Object = m.Invoke(obj, callArgs)
         Print(result)
