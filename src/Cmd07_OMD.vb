@@ -134,7 +134,7 @@ Public Class Cmd07_OMD
                         retSub = oOmd.GetByArtikelNr(sLFNr, aIdentNr(n), aArtNr(n), sDatapackage, bPicDownload)
                         If retSub.isOK = False Then
                             ret.par0 = "Msg"
-                            ret.par1 = str_sNLs(ret.par1, retSub.par1)
+                            ret.par1 = str_sNLs(ret.par1, retSub.ErrorMsg)
                         End If
                         ' Runs whether or not the fetch for this article succeeded.
                         If bSetDefaultPic = True Then

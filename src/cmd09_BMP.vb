@@ -15,6 +15,8 @@ Public Class Cmd09_BMP
         Dim ret As ixneLiaResult = New ixneLiaResult
         Try
 
+            ' GDI+ takes the path as it is; MONO_IOMAP maps the separators of managed file calls only.
+            sFileName = sFileName.Replace("\"c, IO.Path.DirectorySeparatorChar) : sFilenameNew = sFilenameNew.Replace("\"c, IO.Path.DirectorySeparatorChar)
             Dim imgB As Bitmap = New Bitmap(sFileName)
             Dim iPixX As Integer = 0
             Dim resize As Single = 0
