@@ -158,11 +158,11 @@ Public Class Cmd19_eTermin
                     If (item.Belegart = "Auftrag" Or item.Belegart = "Wabericht") And item.BelegNr <> 0 Then
                         Dim auftrag As New Tab_Auftrag(item.Belegart, item.BelegNr)
                         If Not auftrag.NoMatch Then
-                            post.street = auftrag.ObjStrasse
-                            post.zip = auftrag.ObjSPLZ
-                            post.city = auftrag.ObjSOrt
-                            post.lastname = auftrag.ObjName1
-                            post.phone = auftrag.ObjTel1
+                            post.street = modAf.c_UriStr(auftrag.ObjStrasse)
+                            post.zip = modAf.c_UriStr(auftrag.ObjSPLZ)
+                            post.city = modAf.c_UriStr(auftrag.ObjSOrt)
+                            post.lastname = modAf.c_UriStr(auftrag.ObjName1)
+                            post.phone = modAf.c_UriStr(auftrag.ObjTel1)
                         End If
                     End If
                     result = Exp_Appointment_Post(item, post)
@@ -177,11 +177,11 @@ Public Class Cmd19_eTermin
                     If (item.Belegart = "Auftrag" Or item.Belegart = "Wabericht") And item.BelegNr <> 0 Then
                         Dim auftrag As New Tab_Auftrag(item.Belegart, item.BelegNr)
                         If Not auftrag.NoMatch Then
-                            put.street = auftrag.ObjStrasse
-                            put.zip = auftrag.ObjSPLZ
-                            put.city = auftrag.ObjSOrt
-                            put.lastname = auftrag.ObjName1
-                            put.phone = auftrag.ObjTel1
+                            put.street = modAf.c_UriStr(auftrag.ObjStrasse)
+                            put.zip = modAf.c_UriStr(auftrag.ObjSPLZ)
+                            put.city = modAf.c_UriStr(auftrag.ObjSOrt)
+                            put.lastname = modAf.c_UriStr(auftrag.ObjName1)
+                            put.phone = modAf.c_UriStr(auftrag.ObjTel1)
                         End If
                     End If
                     result = Exp_Appointment_Put(item, put)

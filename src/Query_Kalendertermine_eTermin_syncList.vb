@@ -168,7 +168,7 @@ Public Class Query_Kalendertermine_eTermin_syncList
                         it.eTerminCalID = c_int(dr("eTerminCalID"))
                         it.eTerminSyncTime = c_Date(dr("eTerminSyncTime"))
                         it.eTerminSyncMaster = c_str(dr("eTerminSyncMaster"))
-                        it.eTerminExternalID = c_str(dr("eTerminExternalID"))
+                        it.eTerminExternalID = Col_Str(dr, "eTerminExternalID")
 
                         Items.Add(it)
                     Next

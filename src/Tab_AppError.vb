@@ -11,12 +11,12 @@ Public Class Tab_AppError
         Try
             modDB.DB_Check_Init("ADRESSEN")
             ' Single quotes are doubled so the text stays one SQL string literal. For example,
-            ' O'Brien becomes ErrText = 'O''Brien'.
+            ' O'Brien becomes ErrText = 'O''Brien'. MySQL reads a backslash as an escape, so there
+            ' it is doubled too: C:\Temp becomes 'C:\\Temp'.
+            If modGlobals.dbAdressen.IsMySQL Then ErrText = Replace(ErrText, "\", "\\")
             Dim sFilter As String =
                "ErrText = '" & Replace(ErrText, "'", "''") & "'"
 
-            ' The same filter string goes to both databases, so it must stay valid in both Access
-            ' and MySQL syntax.
             If modGlobals.dbAdressen.IsMySQL Then
                 b = ErrRec_existsMySql(sFilter)
             Else

@@ -281,9 +281,10 @@ Public MustInherit Class Tab_ff_ME_Base
             If Not IsNothing(conn) Then
                 Using conn
                     Dim SQL As String = "UPDATE " & TableName & " SET " &
-                        "  " &
+                        " [ME] = ? " &
                         " WHERE DN_ME = ?"
                     Using cmd As OleDb.OleDbCommand = New OleDb.OleDbCommand(SQL, conn)
+                        cmd.Parameters.Add("@pME", OleDb.OleDbType.VarChar).Value = c_left(pME, 4)
                         cmd.Parameters.Add("@DN_ME", OleDb.OleDbType.VarChar).Value = DN_ME
                         Try
                             conn.Open()
@@ -311,9 +312,10 @@ Public MustInherit Class Tab_ff_ME_Base
             If Not IsNothing(conn) Then
                 Using conn
                     Dim SQL As String = "UPDATE " & TableName & " SET " &
-                        "  " &
+                        " `ME` = @pME " &
                         " WHERE DN_ME = @DN_ME"
                     Using cmd As MySqlCommand = New MySqlCommand(SQL, conn)
+                        cmd.Parameters.AddWithValue("@pME", c_left(pME, 4))
                         cmd.Parameters.AddWithValue("@DN_ME", DN_ME)
                         Try
                             conn.Open()

@@ -30,7 +30,7 @@ Public Module modDB
     End Sub
 
     ''' <summary>The column's text, "" for NULL; iLen cuts it to that length, 0 = no limit.</summary>
-    Public Function Col_Str(dr As IDataRecord, sCol As String, Optional iLen As Integer = 0) As String
+    Public Function Col_Str(dr As Object, sCol As String, Optional iLen As Integer = 0) As String
         Return c_left(c_str(dr(sCol)), iLen)
     End Function
     Public Function Col_int(dr As IDataRecord, sCol As String) As Integer

@@ -81,6 +81,10 @@ Public Class CoreTests
         Sql("INSERT INTO AppErrors (ErrText) VALUES (@p0)", "Fehler 'x'")
         Assert.True(IxneLia.Tab_AppError.ErrRec_exists("Fehler 'x'"))
         Assert.False(IxneLia.Tab_AppError.ErrRec_exists("anderer Fehler"))
+        ' a backslash is a character of the text, not an escape of the SQL string
+        Sql("INSERT INTO AppErrors (ErrText) VALUES (@p0), (@p1)", "Pfad C:\Temp\neu nicht gefunden", "Pfad C:\")
+        Assert.True(IxneLia.Tab_AppError.ErrRec_exists("Pfad C:\Temp\neu nicht gefunden"))
+        Assert.True(IxneLia.Tab_AppError.ErrRec_exists("Pfad C:\"))
     End Sub
 
     <Fact>

@@ -120,6 +120,17 @@ Public Class ETerminTests
     End Sub
 
     <Fact>
+    Public Sub The_site_address_of_an_order_reaches_the_service_whole()
+        Sql("DELETE FROM Auftrag WHERE Nr = 990201")
+        Sql("INSERT INTO Auftrag (Nr, ObjName1, `ObjStraße`, `ObjS-PLZ`, `ObjS-Ort`, ObjTel1) VALUES (990201, 'Müller & Sohn GmbH', 'Hauptstr. 5 #2', '10115', 'Berlin', '+49 30 1')")
+        Dim id = Termin("Mit Adresse", Date.Today.AddDays(1).AddHours(8))
+        Sql("UPDATE KalenderTermine SET Belegart = 'Auftrag', BelegNr = 990201 WHERE ID = @p0", id)
+        Call New Cmd19_eTermin().Exp_Appointment(Kal, "Monteur Meier", Mitarb)
+        Dim a = OnlineListe().Single(Function(x) CStr(x.ID) = CStr(Wert("eTerminID", id)))
+        Assert.Equal("Müller & Sohn GmbH" & vbCrLf & "Hauptstr. 5 #2" & vbCrLf & "10115 Berlin" & vbCrLf & "+49 30 1", a.GetAdresse())
+    End Sub
+
+    <Fact>
     Public Sub A_wrong_private_key_gives_401_and_changes_nothing()
         Dim id = Termin("Nicht gesendet", Date.Today.AddDays(1).AddHours(8))
         Sql("DELETE FROM eTermin_Calendar")

@@ -94,6 +94,16 @@ Public Class TabTests
         Assert.True(New Tab_Auftrag("Gutschrift", 990101).NoMatch)
     End Sub
 
+    ''' <summary>The OMD job maps the supplier's units through ff_ME.</summary>
+    <Fact>
+    Public Sub ff_ME_Update_changes_the_unit()
+        Sql("DELETE FROM ff_ME WHERE DN_ME = 'T3D'")
+        Assert.True(New Tab_ff_ME With {.DN_ME = "T3D", .pME = "Stk"}.Insert())
+        Dim m As New Tab_ff_ME("T3D") With {.pME = "Paar"}
+        Assert.True(m.Update())
+        Assert.Equal("Paar", New Tab_ff_ME("T3D").pME)
+    End Sub
+
     <Fact>
     Public Sub Log_date_left_unset_is_NULL_until_Ende_writes_it()
         Dim sVorgang = "T3D_" & Guid.NewGuid().ToString("N").Substring(0, 20)
