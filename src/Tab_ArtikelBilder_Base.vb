@@ -88,30 +88,18 @@ Public MustInherit Class Tab_ArtikelBilder_Base
             Return Execute_Access("UPDATE " & TableName & " SET [IdentNr] = ?, [BildID] = ?, [BildSize] = ?, [KzStandard] = ? WHERE ID = " & ID)
         End If
     End Function
-    ''' <summary>
-    ''' An empty filter deletes every row of the table.
-    ''' </summary>
-    Public Function DeleteByFilter(sFilter As String) As Boolean
-        If dbMaterial.IsMySQL Then
-            Return Execute_MySQL(SQL_GetDelStr(TableName, sFilter), False)
-        Else
-            Return Execute_Access(SQL_GetDelStr(TableName, sFilter), False)
-        End If
-    End Function
 
     ''' <summary>
-    ''' Runs the statement with the fields as parameters (bPars) or none. Access binds the ? by
-    ''' position, so the parameters follow the column order of Insert and Update.
+    ''' Runs the statement with the fields as parameters. Access binds the ? by position, so the
+    ''' parameters follow the column order of Insert and Update.
     ''' </summary>
-    Private Function Execute_MySQL(sSQL As String, Optional bPars As Boolean = True) As Boolean
+    Private Function Execute_MySQL(sSQL As String) As Boolean
         Try
             Using conn As MySqlConnection = dbMaterial.getConnMySQL(), cmd As New MySqlCommand(sSQL, conn)
-                If bPars Then
-                    cmd.Parameters.AddWithValue("@IdentNr", c_left(IdentNr, 20))
-                    cmd.Parameters.AddWithValue("@BildID", BildID)
-                    cmd.Parameters.AddWithValue("@BildSize", BildSize)
-                    cmd.Parameters.AddWithValue("@KzStandard", KzStandard)
-                End If
+                cmd.Parameters.AddWithValue("@IdentNr", c_left(IdentNr, 20))
+                cmd.Parameters.AddWithValue("@BildID", BildID)
+                cmd.Parameters.AddWithValue("@BildSize", BildSize)
+                cmd.Parameters.AddWithValue("@KzStandard", KzStandard)
                 conn.Open()
                 cmd.ExecuteNonQuery()
                 Return True
@@ -120,15 +108,13 @@ Public MustInherit Class Tab_ArtikelBilder_Base
         End Try
         Return False
     End Function
-    Private Function Execute_Access(sSQL As String, Optional bPars As Boolean = True) As Boolean
+    Private Function Execute_Access(sSQL As String) As Boolean
         Try
             Using conn As OleDbConnection = dbMaterial.getConnOleDB(), cmd As New OleDbCommand(sSQL, conn)
-                If bPars Then
-                    cmd.Parameters.Add("@IdentNr", OleDbType.VarChar).Value = c_left(IdentNr, 20)
-                    cmd.Parameters.Add("@BildID", OleDbType.Integer).Value = BildID
-                    cmd.Parameters.Add("@BildSize", OleDbType.Double).Value = BildSize
-                    cmd.Parameters.Add("@KzStandard", OleDbType.Boolean).Value = KzStandard
-                End If
+                cmd.Parameters.Add("@IdentNr", OleDbType.VarChar).Value = c_left(IdentNr, 20)
+                cmd.Parameters.Add("@BildID", OleDbType.Integer).Value = BildID
+                cmd.Parameters.Add("@BildSize", OleDbType.Double).Value = BildSize
+                cmd.Parameters.Add("@KzStandard", OleDbType.Boolean).Value = KzStandard
                 conn.Open()
                 cmd.ExecuteNonQuery()
                 Return True

@@ -3,8 +3,7 @@ Imports MySql.Data.MySqlClient
 
 ''' <summary>
 ''' One line of a run's log (table LogU); PNGUID links it to the Log row of the run. ID is the
-''' AutoIncrement key: Insert does not write it and does not read it back. Every operation picks
-''' the MySQL or Access path from dbDaten.IsMySQL.
+''' AutoIncrement key. Reading picks the MySQL or Access path from dbDaten.IsMySQL.
 ''' </summary>
 Public MustInherit Class Tab_LogU_Base
     Public Property DBGrp As String = "DATEN"
@@ -74,75 +73,4 @@ Public MustInherit Class Tab_LogU_Base
             NoMatch = False
         End If
     End Sub
-
-    Public Function Insert() As Boolean
-        If dbDaten.IsMySQL Then
-            Return Execute_MySQL("INSERT INTO " & TableName & " (`PNGUID`, `DatumZeit`, `Nr`, `LogText`, `Funktion`, `kzError`) VALUES (@PNGUID, @DatumZeit, @Nr, @LogText, @Funktion, @kzError)")
-        Else
-            Return Execute_Access("INSERT INTO " & TableName & " ([PNGUID], [DatumZeit], [Nr], [LogText], [Funktion], [kzError]) VALUES (?, ?, ?, ?, ?, ?)")
-        End If
-    End Function
-    ''' <summary>
-    ''' Writes every field to the row of ID.
-    ''' </summary>
-    Public Function Update() As Boolean
-        If dbDaten.IsMySQL Then
-            Return Execute_MySQL("UPDATE " & TableName & " SET `PNGUID`=@PNGUID, `DatumZeit`=@DatumZeit, `Nr`=@Nr, `LogText`=@LogText, `Funktion`=@Funktion, `kzError`=@kzError WHERE ID = " & ID)
-        Else
-            Return Execute_Access("UPDATE " & TableName & " SET [PNGUID] = ?, [DatumZeit] = ?, [Nr] = ?, [LogText] = ?, [Funktion] = ?, [kzError] = ? WHERE ID = " & ID)
-        End If
-    End Function
-    ''' <summary>
-    ''' An empty filter deletes every row of the table.
-    ''' </summary>
-    Public Function DeleteByFilter(sFilter As String) As Boolean
-        If dbDaten.IsMySQL Then
-            Return Execute_MySQL(SQL_GetDelStr(TableName, sFilter), False)
-        Else
-            Return Execute_Access(SQL_GetDelStr(TableName, sFilter), False)
-        End If
-    End Function
-
-    ''' <summary>
-    ''' Runs the statement with the fields as parameters (bPars) or none. Access binds the ? by
-    ''' position, so the parameters follow the column order of Insert and Update.
-    ''' </summary>
-    Private Function Execute_MySQL(sSQL As String, Optional bPars As Boolean = True) As Boolean
-        Try
-            Using conn As MySqlConnection = dbDaten.getConnMySQL(), cmd As New MySqlCommand(sSQL, conn)
-                If bPars Then
-                    cmd.Parameters.AddWithValue("@PNGUID", c_left(PNGUID, 50))
-                    CmdPars_AddDate(cmd, "DatumZeit", DatumZeit)
-                    cmd.Parameters.AddWithValue("@Nr", Nr)
-                    cmd.Parameters.AddWithValue("@LogText", LogText)
-                    cmd.Parameters.AddWithValue("@Funktion", c_left(Funktion, 255))
-                    cmd.Parameters.AddWithValue("@kzError", kzError)
-                End If
-                conn.Open()
-                cmd.ExecuteNonQuery()
-                Return True
-            End Using
-        Catch ex As Exception : msgError(ex, sSQL)
-        End Try
-        Return False
-    End Function
-    Private Function Execute_Access(sSQL As String, Optional bPars As Boolean = True) As Boolean
-        Try
-            Using conn As OleDbConnection = dbDaten.getConnOleDB(), cmd As New OleDbCommand(sSQL, conn)
-                If bPars Then
-                    cmd.Parameters.Add("@PNGUID", OleDbType.VarChar).Value = c_left(PNGUID, 50)
-                    CmdPars_AddDate(cmd, "DatumZeit", DatumZeit)
-                    cmd.Parameters.Add("@Nr", OleDbType.Integer).Value = Nr
-                    cmd.Parameters.Add("@LogText", OleDbType.LongVarChar).Value = LogText
-                    cmd.Parameters.Add("@Funktion", OleDbType.VarChar).Value = c_left(Funktion, 255)
-                    cmd.Parameters.Add("@kzError", OleDbType.Boolean).Value = kzError
-                End If
-                conn.Open()
-                cmd.ExecuteNonQuery()
-                Return True
-            End Using
-        Catch ex As Exception : msgError(ex, sSQL)
-        End Try
-        Return False
-    End Function
 End Class

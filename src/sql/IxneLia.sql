@@ -55,7 +55,7 @@ CREATE TABLE IF NOT EXISTS mobAndroidEinstArtikelTreeID (
   ArtikelTreeID INT NOT NULL PRIMARY KEY
 );
 
--- Tables of the Tab and Query classes and the Cmd jobs (issue 3). Keys read back after an insert are
+-- Tables of the Tab and Query classes and the Cmd jobs. Keys read back after an insert are
 -- AUTO_INCREMENT; a GUID the inserts leave out comes from the table.
 
 -- Addresses (ADRESSEN)
@@ -1075,5 +1075,5 @@ CREATE TABLE IF NOT EXISTS LfZahlAuftragSepaPos (
   StatusInfo VARCHAR(120) NOT NULL DEFAULT ''
 );
 
--- eTermin sync (issue 8): NULL in eTerminSyncMaster marks a local change waiting for export (Exp_Appointment selects "is Null")
+-- eTermin sync: NULL in eTerminSyncMaster marks a local change waiting for export (Exp_Appointment selects "is Null")
 ALTER TABLE eTermin_Sync MODIFY eTerminSyncMaster VARCHAR(10) NULL;

@@ -22,7 +22,7 @@ Module Omd
         mCfg = cfg
     End Sub
 
-    ' /omd/token, /omd/<version>/product[/bySupplierPID], /omd/files/<supplierPid>/<name>[/0]
+    ' /omd/token, /omd/<version>/product[/bySupplierPID], /omd/files/<supplierPid>/<name>
     Sub Handle(ctx As HttpListenerContext, teile As String())
         Dim m As String = ctx.Request.HttpMethod
         If teile.Length = 2 AndAlso teile(1) = "token" AndAlso m = "POST" Then
@@ -145,11 +145,9 @@ Module Omd
         If ctx.Request.Headers("Authorization") IsNot Nothing AndAlso Angemeldet(ctx) Is Nothing Then
             Send(ctx, 401, "{""error"":""invalid_token""}") : Return
         End If
-        Dim n As Integer = teile.Length
-        If n = 5 AndAlso teile(4) = "0" Then n = 4   ' RestSharp's resource "0" appended to the URL
         Dim p As JToken = Finde(mCfg("products"), "supplierPid", Uri.UnescapeDataString(teile(2)))
         Dim name As String = Uri.UnescapeDataString(teile(3))
-        If n <> 4 OrElse p Is Nothing OrElse Not {"pictures", "documents"}.Any(Function(s) Finde(p(s), "name", name) IsNot Nothing) Then
+        If teile.Length <> 4 OrElse p Is Nothing OrElse Not {"pictures", "documents"}.Any(Function(s) Finde(p(s), "name", name) IsNot Nothing) Then
             Send(ctx, 404, "{""error"":""not found""}") : Return
         End If
         Dim ext As String = Path.GetExtension(name).ToLowerInvariant()

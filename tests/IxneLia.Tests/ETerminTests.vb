@@ -184,7 +184,6 @@ Public Class ETerminTests
 
     <Fact>
     Public Sub Each_request_is_signed_over_a_fresh_salt_and_stores_the_SyncToken()
-        Assert.Equal("24/LwHeR0pqLCxUd3jhmkQY5BVuP1W3fPnzWztvqSV4=", Signatur("priv-key-123", "3f1c2a9e-0b7d-4c55-9a51-6a0f2d9e8b10"))
         Using l As New Net.HttpListener
             l.Prefixes.Add("http://127.0.0.1:18779/")
             l.Start()

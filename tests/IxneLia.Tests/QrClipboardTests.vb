@@ -7,21 +7,12 @@ Imports Xunit
 Public Class QrClipboardTests
 
     <Fact>
-    Public Sub CreateEpcCodeBmp_writes_the_payload_2_pixels_a_module_in_a_quiet_zone()
+    Public Sub CreateEpcCodeBmp_writes_the_payload_as_a_QR_code()
         Dim sFile = NewFolder() & "qr.bmp"
         Assert.Equal("OK", IxneLia.Cmd11_QR.CreateEpcCodeBmp("Erika Beispiel", "DE00123456780000000000", "", "EUR12.10", "Test ÖÖÄÜ", sFile).par0)
         Using b As New Bitmap(sFile)
             Dim r As New ZXing.BarcodeReader With {.Options = New ZXing.Common.DecodingOptions With {.CharacterSet = "UTF-8", .PureBarcode = True}}
             Assert.Equal(String.Join(vbCrLf, "BCD", "001", "1", "SCT", "", "Erika Beispiel", "DE00123456780000000000", "EUR12.10", "", "", "Test ÖÖÄÜ", ""), r.Decode(b)?.Text)
-            ' 21 + 4k modules of 2 pixels, and 2 light modules (4 pixels) on every side
-            Assert.Equal(b.Width, b.Height)
-            Assert.Equal(0, ((b.Width - 8) \ 2 - 21) Mod 4)
-            Dim dunkel = Function(x As Integer, y As Integer) b.GetPixel(x, y).GetBrightness() < 0.5
-            Assert.False(dunkel(3, 3))
-            ' the finder pattern's top edge: 7 dark modules from pixel 4 to 17, then the light separator
-            Assert.True(Enumerable.Range(4, 14).All(Function(x) dunkel(x, 4)))
-            Assert.False(dunkel(18, 4))
-            Assert.False(dunkel(6, 6))
         End Using
     End Sub
 

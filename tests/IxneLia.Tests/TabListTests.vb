@@ -30,15 +30,6 @@ Public Class TabListTests
         Assert.Equal(2.5, New Tab_ArtikelBilder(r.ID).BildSize)
         Assert.False(r.ReadByFilter("BildID = 42 and IdentNr = 'TL''1'", ""))
         Assert.True(r.NoMatch)
-        Assert.True(New Tab_LogU(-1).NoMatch)
-    End Sub
-
-    <Fact>
-    Public Sub DeleteByFilter_with_an_empty_filter_clears_the_table()
-        Dim u As New Tab_LogU With {.PNGUID = "tl", .LogText = "x"}
-        Assert.True(u.Insert())
-        Assert.True(u.DeleteByFilter(""))
-        Assert.Equal(0L, CLng(Sql("SELECT COUNT(*) FROM LogU")))
     End Sub
 
     ''' <summary>The OMD job's selling-price mode: the supplier's option, else the default.</summary>
