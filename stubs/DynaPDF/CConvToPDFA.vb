@@ -1,9 +1,12 @@
 ' Stand-in for the project class CConvToPDFA, which hands PDF/A and ZUGFeRD conversion to the
-' commercial DynaPDF library (not available here). With iTextSharp.LGPLv2.Core it marks a copy as
-' PDF/A (XMP identification; PDF/A-3 for ZUGFeRD with the ZUGFeRD schema) and embeds the invoice
-' file as the document's associated file. It neither checks nor repairs conformance (fonts,
-' colour profile), as DynaPDF's conversion would.
+' commercial DynaPDF library (not available here). The PDF/A conversion (fonts embedded, sRGB output
+' intent, pdfaid identification, PDF 1.4 for PDF/A-1) is handed on to Debian's ghostscript: pdfwrite
+' with the PDF/A prolog and the sRGB profile that ghostscript ships. With iTextSharp.LGPLv2.Core the
+' invoice file is then embedded as the document's associated file and the ZUGFeRD schema added to
+' the XMP metadata. The target is written only when all of it worked.
+Imports System.Diagnostics
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports iTextSharp.text.pdf
 
 Namespace DynaPDF
@@ -21,11 +24,11 @@ Namespace DynaPDF
 
         Private Function Konvertieren(ByVal Typ As TConformanceType, ByVal sIn As String, ByVal sAnhang As String, ByVal sOut As String) As CConvResult
             Try
-                Dim rdr As New PdfReader(File.ReadAllBytes(sIn))
                 Dim iTeil As Integer = If(Typ = TConformanceType.ctPDFA_1b_2005, 1, If(Typ = TConformanceType.ctPDFA_2b, 2, 3))
                 If Len(sAnhang) Then iTeil = 3
-                Using fs As New FileStream(sOut, FileMode.Create)
-                    Dim st As New PdfStamper(rdr, fs, If(iTeil = 1, PdfWriter.VERSION_1_4, PdfWriter.VERSION_1_7))
+                Dim rdr As New PdfReader(If(Typ = TConformanceType.ctNormalize, File.ReadAllBytes(sIn), PdfA(iTeil, sIn)))
+                Using ms As New MemoryStream
+                    Dim st As New PdfStamper(rdr, ms, If(iTeil = 1, PdfWriter.VERSION_1_4, PdfWriter.VERSION_1_7))
                     Dim sName As String = ""
                     If Len(sAnhang) Then
                         sName = Path.GetFileName(sAnhang)
@@ -37,8 +40,9 @@ Namespace DynaPDF
                         st.AddFileAttachment(sName, spec)
                         rdr.Catalog.Put(New PdfName("AF"), New PdfArray(spec.Reference))
                     End If
-                    If Typ <> TConformanceType.ctNormalize Then st.XmpMetadata = System.Text.Encoding.UTF8.GetBytes(Xmp(Typ, iTeil, sName))
+                    If Typ <> TConformanceType.ctNormalize Then st.XmpMetadata = System.Text.Encoding.UTF8.GetBytes(Xmp(Typ, System.Text.Encoding.UTF8.GetString(rdr.Metadata), sName))
                     st.Close()
+                    File.WriteAllBytes(sOut, ms.ToArray())
                 End Using
                 Return New CConvResult With {.isOK = True}
             Catch ex As Exception
@@ -46,10 +50,32 @@ Namespace DynaPDF
             End Try
         End Function
 
-        Private Shared Function Xmp(ByVal Typ As TConformanceType, ByVal iTeil As Integer, ByVal sDatei As String) As String
-            Dim s As String = "<?xpacket begin=""" & ChrW(&HFEFF) & """ id=""W5M0MpCehiHzreSzNTczkc9d""?>" &
-                "<x:xmpmeta xmlns:x=""adobe:ns:meta/""><rdf:RDF xmlns:rdf=""http://www.w3.org/1999/02/22-rdf-syntax-ns#"">" &
-                "<rdf:Description rdf:about="""" xmlns:pdfaid=""http://www.aiim.org/pdfa/ns/id/""><pdfaid:part>" & iTeil & "</pdfaid:part><pdfaid:conformance>B</pdfaid:conformance></rdf:Description>"
+        ''' <summary>sIn converted to PDF/A-iTeil (level B) by ghostscript.</summary>
+        Private Shared Function PdfA(ByVal iTeil As Integer, ByVal sIn As String) As Byte()
+            Const sIcc As String = "/usr/share/color/icc/ghostscript/srgb.icc"
+            Dim sQuelle As String = Path.GetTempFileName(), sProlog As String = Path.GetTempFileName(), sZiel As String = Path.GetTempFileName()
+            Try
+                File.Copy(sIn, sQuelle, True)
+                ' ghostscript's own PDF/A prolog, with the profile's full path and without its sample title
+                Dim sDef As String = Directory.GetFiles("/usr/share/ghostscript", "PDFA_def.ps", SearchOption.AllDirectories)(0)
+                File.WriteAllText(sProlog, File.ReadAllText(sDef).Replace("(srgb.icc)", "(" & sIcc & ")").Replace("/Title (Title)", ""))
+                Dim psi As New ProcessStartInfo("gs", String.Format("-q -dBATCH -dNOPAUSE -sstdout=%stderr -sDEVICE=pdfwrite -dPDFA={0} -dPDFACompatibilityPolicy=1 -dCompatibilityLevel={1} -sColorConversionStrategy=RGB --permit-file-read={2} -sOutputFile={3} {4} {5}",
+                                                               iTeil, If(iTeil = 1, "1.4", "1.7"), sIcc, sZiel, sProlog, sQuelle)) With {.UseShellExecute = False, .RedirectStandardError = True}
+                Using p As Process = Process.Start(psi)
+                    Dim sMeldung As String = p.StandardError.ReadToEnd()
+                    p.WaitForExit()
+                    If p.ExitCode <> 0 Then Throw New Exception("ghostscript: " & sMeldung)
+                End Using
+                Return File.ReadAllBytes(sZiel)
+            Finally
+                File.Delete(sQuelle) : File.Delete(sProlog) : File.Delete(sZiel)
+            End Try
+        End Function
+
+        ''' <summary>ghostscript's XMP packet sAlt (with the pdfaid identification), for ZUGFeRD with the ZUGFeRD schema.
+        ''' ghostscript writes the producer as an attribute; as an element the stamper sets it as in the document info.</summary>
+        Private Shared Function Xmp(ByVal Typ As TConformanceType, ByVal sAlt As String, ByVal sDatei As String) As String
+            Dim s As String = ""
             If Typ >= TConformanceType.ctZUGFeRD_Basic Then
                 Dim sStufe As String = {"BASIC", "COMFORT", "EXTENDED"}(Typ - TConformanceType.ctZUGFeRD_Basic)
                 s &= "<rdf:Description rdf:about="""" xmlns:zf=""urn:ferd:pdfa:CrossIndustryDocument:invoice:1p0#""><zf:DocumentType>INVOICE</zf:DocumentType>" &
@@ -63,7 +89,7 @@ Namespace DynaPDF
                 Next
                 s &= "</rdf:Seq></pdfaSchema:property></rdf:li></rdf:Bag></pdfaExtension:schemas></rdf:Description>"
             End If
-            Return s & "</rdf:RDF></x:xmpmeta><?xpacket end=""w""?>"
+            Return Regex.Replace(sAlt, "pdf:Producer='([^']*)'/>", "><pdf:Producer>$1</pdf:Producer></rdf:Description>").Replace("</rdf:RDF>", s & "</rdf:RDF>")
         End Function
 
     End Class

@@ -102,11 +102,14 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
     Public Sub AddAttach_embeds_the_invoice_and_getAttach_reads_it_back()
         IO.File.WriteAllText(d & "rechnung.xml", "<Rechnung Nr=""1""/>")
         Assert.True(pdf.AddAttach(Neu("a.pdf", "A1"), d & "rechnung.xml", d & "z.pdf", TConformanceType.ctZUGFeRD_Basic, "Rechnung").isOK)
-        Assert.Contains("<pdfaid:part>3</pdfaid:part>", Text.Encoding.UTF8.GetString(New PdfReader(d & "z.pdf").Metadata))
+        Assert.Matches("pdfaid:part(=""|>)3", Text.Encoding.UTF8.GetString(New PdfReader(d & "z.pdf").Metadata))
+        Assert.NotNull(New PdfReader(d & "z.pdf").Catalog.GetAsArray(PdfName.Outputintents))
         Dim r = pdf.getAttach(d & "z.pdf")
         Assert.True(r.isOK, r.ErrorMsg)
         Assert.Equal("rechnung.xml", r.par3)
         Assert.Equal(IO.File.ReadAllBytes(d & "rechnung.xml"), IO.File.ReadAllBytes(r.par2))
+        Assert.False(pdf.AddAttach(d & "a.pdf", d & "fehlt.xml", d & "y.pdf", TConformanceType.ctZUGFeRD_Basic, "Rechnung").isOK)
+        Assert.False(IO.File.Exists(d & "y.pdf"))
     End Sub
 
     <Fact>
@@ -117,9 +120,14 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
     End Sub
 
     <Fact>
-    Public Sub Convert2PDFA_marks_the_copy_and_names_a_file_it_could_not_write()
+    Public Sub Convert2PDFA_embeds_the_fonts_adds_an_sRGB_output_intent_and_names_a_file_it_could_not_write()
         Assert.True(pdf.Convert2PDFA(Neu("a.pdf", "A1"), d & "z.pdf", TConformanceType.ctPDFA_2b).isOK)
-        Assert.Contains("<pdfaid:part>2</pdfaid:part>", Text.Encoding.UTF8.GetString(New PdfReader(d & "z.pdf").Metadata))
+        Dim rdr As New PdfReader(d & "z.pdf")
+        Assert.Matches("pdfaid:part(=""|>)2", Text.Encoding.UTF8.GetString(rdr.Metadata))
+        Dim fonts = rdr.GetPageN(1).GetAsDict(PdfName.Resources).GetAsDict(PdfName.Font)
+        Assert.All(fonts.Keys, Sub(k) Assert.True({PdfName.Fontfile, PdfName.Fontfile2, PdfName.Fontfile3}.Any(Function(f) fonts.GetAsDict(k).GetAsDict(PdfName.Fontdescriptor)?.Get(f) IsNot Nothing)))
+        Dim profil = PdfReader.GetStreamBytes(CType(PdfReader.GetPdfObject(rdr.Catalog.GetAsArray(PdfName.Outputintents).GetAsDict(0).Get(PdfName.Destoutputprofile)), PrStream))
+        Assert.Equal("RGB ", Text.Encoding.ASCII.GetString(profil, 16, 4))
         Assert.Equal("A1", Seitentext(d & "z.pdf", 1))
         Assert.StartsWith("Datei '" & d & "y.pdf' konnte nicht erstellt werden!", pdf.Convert2PDFA(d & "fehlt.pdf", d & "y.pdf", TConformanceType.ctPDFA_2b).ErrorMsg)
     End Sub
