@@ -149,9 +149,13 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
     End Sub
 
     <Fact>
-    Public Sub Optimize_writes_a_copy_with_the_same_pages()
-        Assert.True(pdf.Optimize(Neu("a.pdf", "A1", "A2"), d & "z.pdf", 80, 80, 150).isOK)
-        Assert.Equal({"A1", "A2"}, {1, 2}.Select(Function(p) Seitentext(d & "z.pdf", p)))
+    Public Sub Optimize_scales_an_image_down_to_the_minimum_resolution()
+        Assert.True(pdf.Optimize(Scan(), d & "z.pdf", 30, 30, 96).isOK)
+        Dim xo = New PdfReader(d & "z.pdf").GetPageN(1).GetAsDict(PdfName.Resources).GetAsDict(PdfName.Xobject)
+        Dim bild = CType(PdfReader.GetPdfObject(xo.Get(xo.Keys.Single())), PrStream)
+        ' 1200 pixels across the A4 page's 595 points were 145 ppi.
+        Assert.Equal(96.0, Math.Round(bild.GetAsNumber(PdfName.Width).IntValue * 72 / PageSize.A4.Width))
+        Assert.Equal("S1", Seitentext(d & "z.pdf", 1))
     End Sub
 
     <Theory>
@@ -206,6 +210,26 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
         Return d & sName
     End Function
 
+    ''' <summary>A one-page A4 PDF showing "S1" over a 1200 x 1700 JPEG that fills the page.</summary>
+    Private Function Scan() As String
+        Dim jpg As New IO.MemoryStream
+        Using bmp As New Drawing.Bitmap(1200, 1700)
+            bmp.Save(jpg, Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        Using fs As New IO.FileStream(d & "scan.pdf", IO.FileMode.Create)
+            Dim doc As New Document(PageSize.A4)
+            Dim w = PdfWriter.GetInstance(doc, fs)
+            doc.Open()
+            Dim img = Image.GetInstance(jpg.ToArray())
+            img.ScaleAbsolute(PageSize.A4.Width, PageSize.A4.Height)
+            img.SetAbsolutePosition(0, 0)
+            w.DirectContentUnder.AddImage(img)
+            doc.Add(New Paragraph("S1"))
+            doc.Close()
+        End Using
+        Return d & "scan.pdf"
+    End Function
+
     ''' <summary>A one-page form with a text field for each "Name" or "Name=Value"; its default value
     ''' is the placeholder "&lt;Name&gt;".</summary>
     Private Function Formular(ParamArray felder() As String) As String
@@ -236,7 +260,7 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
         If xo IsNot Nothing Then
             For Each k In xo.Keys
                 Dim st = TryCast(PdfReader.GetPdfObject(xo.Get(k)), PrStream)
-                If st IsNot Nothing Then s &= Zeichen(PdfReader.GetStreamBytes(st), st.GetAsDict(PdfName.Resources))
+                If st IsNot Nothing AndAlso PdfName.Form.Equals(st.Get(PdfName.Subtype)) Then s &= Zeichen(PdfReader.GetStreamBytes(st), st.GetAsDict(PdfName.Resources))
             Next
         End If
         Return s
