@@ -656,6 +656,11 @@ Namespace DynaPDF
                         st.AddFileAttachment(a.Beschreibung, PdfReader.GetStreamBytes(a.Strom), a.Datei, a.Datei)
                     Next
                 End If
+                If mFlachForm Then ' values without an appearance (NeedAppearances) get one, else flattening drops them
+                    For Each n As String In af.Fields.Where(Function(kv) kv.Value.Widgets.Any(Function(w) w.Get(PdfName.Ap) Is Nothing)).Select(Function(kv) kv.Key).ToList()
+                        af.RegenerateField(n)
+                    Next
+                End If
                 st.FormFlattening = mFlachForm
                 Dim info As New System.util.NullValueDictionary(Of String, String)
                 For Each kv In mInfo

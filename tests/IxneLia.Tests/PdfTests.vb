@@ -142,10 +142,17 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
 
     <Fact>
     Public Sub FrmFlatten_leaves_no_fields_and_the_values_on_the_page()
-        Dim r = pdf.FrmFlatten(Formular("Name1=Fritz"), d & "z.pdf")
+        ' Name2 has its value but no appearance, as forms written for NeedAppearances have.
+        Dim q As New PdfReader(Formular("Name1=Fritz", "Name2=Paul"))
+        q.AcroFields.GetFieldItem("Name2").GetWidget(0).Remove(PdfName.Ap)
+        Using fs As New IO.FileStream(d & "q.pdf", IO.FileMode.Create)
+            Call New PdfStamper(q, fs).Close()
+        End Using
+        Dim r = pdf.FrmFlatten(d & "q.pdf", d & "z.pdf")
         Assert.True(r.isOK, r.ErrorMsg)
         Assert.Empty(New PdfReader(d & "z.pdf").AcroFields.Fields)
         Assert.Contains("Fritz", Seitentext(d & "z.pdf", 1))
+        Assert.Contains("Paul", Seitentext(d & "z.pdf", 1))
     End Sub
 
     <Fact>
