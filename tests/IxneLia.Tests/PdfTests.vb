@@ -102,11 +102,14 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
     Public Sub AddAttach_embeds_the_invoice_and_getAttach_reads_it_back()
         IO.File.WriteAllText(d & "rechnung.xml", "<Rechnung Nr=""1""/>")
         Assert.True(pdf.AddAttach(Neu("a.pdf", "A1"), d & "rechnung.xml", d & "z.pdf", TConformanceType.ctZUGFeRD_Basic, "Rechnung").isOK)
-        Assert.Contains("<pdfaid:part>3</pdfaid:part>", Text.Encoding.UTF8.GetString(New PdfReader(d & "z.pdf").Metadata))
+        Assert.Matches("pdfaid:part(=""|>)3", Text.Encoding.UTF8.GetString(New PdfReader(d & "z.pdf").Metadata))
+        Assert.NotNull(New PdfReader(d & "z.pdf").Catalog.GetAsArray(PdfName.Outputintents))
         Dim r = pdf.getAttach(d & "z.pdf")
         Assert.True(r.isOK, r.ErrorMsg)
         Assert.Equal("rechnung.xml", r.par3)
         Assert.Equal(IO.File.ReadAllBytes(d & "rechnung.xml"), IO.File.ReadAllBytes(r.par2))
+        Assert.False(pdf.AddAttach(d & "a.pdf", d & "fehlt.xml", d & "y.pdf", TConformanceType.ctZUGFeRD_Basic, "Rechnung").isOK)
+        Assert.False(IO.File.Exists(d & "y.pdf"))
     End Sub
 
     <Fact>
@@ -117,9 +120,14 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
     End Sub
 
     <Fact>
-    Public Sub Convert2PDFA_marks_the_copy_and_names_a_file_it_could_not_write()
+    Public Sub Convert2PDFA_embeds_the_fonts_adds_an_sRGB_output_intent_and_names_a_file_it_could_not_write()
         Assert.True(pdf.Convert2PDFA(Neu("a.pdf", "A1"), d & "z.pdf", TConformanceType.ctPDFA_2b).isOK)
-        Assert.Contains("<pdfaid:part>2</pdfaid:part>", Text.Encoding.UTF8.GetString(New PdfReader(d & "z.pdf").Metadata))
+        Dim rdr As New PdfReader(d & "z.pdf")
+        Assert.Matches("pdfaid:part(=""|>)2", Text.Encoding.UTF8.GetString(rdr.Metadata))
+        Dim fonts = rdr.GetPageN(1).GetAsDict(PdfName.Resources).GetAsDict(PdfName.Font)
+        Assert.All(fonts.Keys, Sub(k) Assert.True({PdfName.Fontfile, PdfName.Fontfile2, PdfName.Fontfile3}.Any(Function(f) fonts.GetAsDict(k).GetAsDict(PdfName.Fontdescriptor)?.Get(f) IsNot Nothing)))
+        Dim profil = PdfReader.GetStreamBytes(CType(PdfReader.GetPdfObject(rdr.Catalog.GetAsArray(PdfName.Outputintents).GetAsDict(0).Get(PdfName.Destoutputprofile)), PrStream))
+        Assert.Equal("RGB ", Text.Encoding.ASCII.GetString(profil, 16, 4))
         Assert.Equal("A1", Seitentext(d & "z.pdf", 1))
         Assert.StartsWith("Datei '" & d & "y.pdf' konnte nicht erstellt werden!", pdf.Convert2PDFA(d & "fehlt.pdf", d & "y.pdf", TConformanceType.ctPDFA_2b).ErrorMsg)
     End Sub
@@ -134,16 +142,27 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
 
     <Fact>
     Public Sub FrmFlatten_leaves_no_fields_and_the_values_on_the_page()
-        Dim r = pdf.FrmFlatten(Formular("Name1=Fritz"), d & "z.pdf")
+        ' Name2 has its value but no appearance, as forms written for NeedAppearances have.
+        Dim q As New PdfReader(Formular("Name1=Fritz", "Name2=Paul"))
+        q.AcroFields.GetFieldItem("Name2").GetWidget(0).Remove(PdfName.Ap)
+        Using fs As New IO.FileStream(d & "q.pdf", IO.FileMode.Create)
+            Call New PdfStamper(q, fs).Close()
+        End Using
+        Dim r = pdf.FrmFlatten(d & "q.pdf", d & "z.pdf")
         Assert.True(r.isOK, r.ErrorMsg)
         Assert.Empty(New PdfReader(d & "z.pdf").AcroFields.Fields)
         Assert.Contains("Fritz", Seitentext(d & "z.pdf", 1))
+        Assert.Contains("Paul", Seitentext(d & "z.pdf", 1))
     End Sub
 
     <Fact>
-    Public Sub Optimize_writes_a_copy_with_the_same_pages()
-        Assert.True(pdf.Optimize(Neu("a.pdf", "A1", "A2"), d & "z.pdf", 80, 80, 150).isOK)
-        Assert.Equal({"A1", "A2"}, {1, 2}.Select(Function(p) Seitentext(d & "z.pdf", p)))
+    Public Sub Optimize_scales_an_image_down_to_the_minimum_resolution()
+        Assert.True(pdf.Optimize(Scan(), d & "z.pdf", 30, 30, 96).isOK)
+        Dim xo = New PdfReader(d & "z.pdf").GetPageN(1).GetAsDict(PdfName.Resources).GetAsDict(PdfName.Xobject)
+        Dim bild = CType(PdfReader.GetPdfObject(xo.Get(xo.Keys.Single())), PrStream)
+        ' 1200 pixels across the A4 page's 595 points were 145 ppi.
+        Assert.Equal(96.0, Math.Round(bild.GetAsNumber(PdfName.Width).IntValue * 72 / PageSize.A4.Width))
+        Assert.Equal("S1", Seitentext(d & "z.pdf", 1))
     End Sub
 
     <Theory>
@@ -198,6 +217,26 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
         Return d & sName
     End Function
 
+    ''' <summary>A one-page A4 PDF showing "S1" over a 1200 x 1700 JPEG that fills the page.</summary>
+    Private Function Scan() As String
+        Dim jpg As New IO.MemoryStream
+        Using bmp As New Drawing.Bitmap(1200, 1700)
+            bmp.Save(jpg, Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        Using fs As New IO.FileStream(d & "scan.pdf", IO.FileMode.Create)
+            Dim doc As New Document(PageSize.A4)
+            Dim w = PdfWriter.GetInstance(doc, fs)
+            doc.Open()
+            Dim img = Image.GetInstance(jpg.ToArray())
+            img.ScaleAbsolute(PageSize.A4.Width, PageSize.A4.Height)
+            img.SetAbsolutePosition(0, 0)
+            w.DirectContentUnder.AddImage(img)
+            doc.Add(New Paragraph("S1"))
+            doc.Close()
+        End Using
+        Return d & "scan.pdf"
+    End Function
+
     ''' <summary>A one-page form with a text field for each "Name" or "Name=Value"; its default value
     ''' is the placeholder "&lt;Name&gt;".</summary>
     Private Function Formular(ParamArray felder() As String) As String
@@ -228,7 +267,7 @@ INSERT INTO Auftrag (Nr, ProjektID, KundenNr, Name1, Name2, ObjID, ObjName1, `Ob
         If xo IsNot Nothing Then
             For Each k In xo.Keys
                 Dim st = TryCast(PdfReader.GetPdfObject(xo.Get(k)), PrStream)
-                If st IsNot Nothing Then s &= Zeichen(PdfReader.GetStreamBytes(st), st.GetAsDict(PdfName.Resources))
+                If st IsNot Nothing AndAlso PdfName.Form.Equals(st.Get(PdfName.Subtype)) Then s &= Zeichen(PdfReader.GetStreamBytes(st), st.GetAsDict(PdfName.Resources))
             Next
         End If
         Return s
