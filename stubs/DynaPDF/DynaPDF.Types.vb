@@ -16,7 +16,6 @@ Namespace DynaPDF
         ptOpen = 0
     End Enum
     Public Enum TPageCoord As Integer
-        pcBottomUp = 0
         pcTopDown = 1
     End Enum
     Public Enum TFStyle As Integer
@@ -31,7 +30,6 @@ Namespace DynaPDF
         taLeft = 0
         taCenter = 1
         taRight = 2
-        taJustify = 3
     End Enum
     Public Enum TCheckBoxChar As Integer
         ccCheck = 0
@@ -40,23 +38,16 @@ Namespace DynaPDF
     Public Enum TFieldFlags As Integer
         ffPassword = &H2000
         ffEdit = &H40000
-        ffComb = &H1000000
     End Enum
     Public Enum TFieldColor As Integer
         fcBackColor = 0
         fcBorderColor = 1
-        fcTextColor = 2
     End Enum
     Public Enum TPDFColorSpace As Integer
         esDeviceRGB = 0
     End Enum
     Public Enum TDocumentInfo As Integer
-        diAuthor = 0
-        diCreator = 1
-        diKeywords = 2
         diProducer = 3
-        diSubject = 4
-        diTitle = 5
     End Enum
     Public Enum TOCAppEvent As Integer
         aePrint = 2
