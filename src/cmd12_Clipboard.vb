@@ -15,7 +15,10 @@ Public Class Cmd12_Clipboard
 
         Try
             ' Clipboard access requires an STA thread. On any other thread it throws.
-            Dim img As Image = Windows.Forms.Clipboard.GetImage()
+            ' Under Mono, Clipboard gives nothing of what another program put on the X clipboard: xclip reads it.
+            Dim bMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+            Dim sTargets As String = If(bMono, System.Text.Encoding.UTF8.GetString(XClip("TARGETS")), "")
+            Dim img As Image = If(bMono, If(sTargets.Contains("image/png"), Image.FromStream(New IO.MemoryStream(XClip("image/png"))), Nothing), Windows.Forms.Clipboard.GetImage())
             If img IsNot Nothing Then
                 ' A GUID file name keeps repeated saves from overwriting each other.
                 sFileDestination = cEinst.PathTemp & GUID_Create() & ".jpg"
@@ -23,8 +26,9 @@ Public Class Cmd12_Clipboard
                 ret.isOK = True
                 ret.par3 = sFileDestination
             Else
-                If Clipboard.ContainsFileDropList() Then
-                    Dim filesCollection As StringCollection = Clipboard.GetFileDropList()
+                If If(bMono, sTargets.Contains("text/uri-list"), Clipboard.ContainsFileDropList()) Then
+                    Dim filesCollection As StringCollection = If(bMono, New StringCollection, Clipboard.GetFileDropList())
+                    If bMono Then filesCollection.AddRange(Split(System.Text.Encoding.UTF8.GetString(XClip("text/uri-list")), vbLf).Where(Function(s) s.StartsWith("file:")).Select(Function(s) New Uri(s.Trim()).LocalPath).ToArray())
                     Dim tmpFilename2 As String
                     Dim e = filesCollection.GetEnumerator()
                     While e.MoveNext()
@@ -46,6 +50,15 @@ Public Class Cmd12_Clipboard
             ret.ErrorMsg = ex.Message
         End Try
         Return ret
+    End Function
+    ''' <summary>Under Mono: what the X clipboard holds as sTarget, read through xclip; empty where it holds none.</summary>
+    Private Shared Function XClip(sTarget As String) As Byte()
+        Dim ms As New IO.MemoryStream
+        Using p As Process = Process.Start(New ProcessStartInfo("xclip", "-selection clipboard -o -t " & sTarget) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            p.StandardOutput.BaseStream.CopyTo(ms)
+            p.WaitForExit()
+        End Using
+        Return ms.ToArray()
     End Function
     Public Shared Function ClipBoard_2Files_Dlg() As ixneLiaResult
         Dim ret As New ixneLiaResult
