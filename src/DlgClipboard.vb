@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Shows what the clipboard holds, as Cmd12_Clipboard.ClipBoard_2Files takes it: the saved image
-''' file or the list of copied files. OK and Cancel set its DialogResult; ClipBoard_2Files_Dlg opens
-''' it with Show(), so the buttons close it themselves.
+''' file or the list of copied files. ClipBoard_2Files_Dlg opens it modal and hands back its Res on OK.
+''' OK has the focus, so Return confirms; Escape cancels.
 ''' </summary>
 Public Class DlgClipboard
     Inherits Form
@@ -11,6 +11,7 @@ Public Class DlgClipboard
     Private lblInfo As New Label With {.Dock = DockStyle.Top, .AutoEllipsis = True}
     Private picBild As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom}
     Private lstDateien As New ListBox With {.Dock = DockStyle.Fill}
+    Public Property Res As ixneLiaResult
 
     Public Sub New()
         Text = "Zwischenablage"
@@ -25,6 +26,8 @@ Public Class DlgClipboard
 
     Private Sub DlgClipboard_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim ret As ixneLiaResult = Cmd12_Clipboard.ClipBoard_2Files()
+        Res = ret
+        ActiveControl = btnOK
         picBild.Visible = Len(ret.par3) > 0
         lstDateien.Visible = Len(ret.par2) > 0
         If picBild.Visible Then

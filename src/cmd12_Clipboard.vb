@@ -68,10 +68,10 @@ Public Class Cmd12_Clipboard
             cEinst.DebugModus = True
 
             Dim dlg As New DlgClipboard
-            dlg.Show()
+            dlg.ShowDialog()
 
             If dlg.DialogResult = DialogResult.OK Then
-
+                ret = dlg.Res
             End If
         Catch ex As Exception
             ret.ErrorMsg = ex.Message
