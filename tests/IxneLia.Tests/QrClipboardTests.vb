@@ -1,9 +1,8 @@
-Imports System.Collections.Specialized
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>The EPC QR code (Cmd11_QR) and the clipboard's files (Cmd12_Clipboard; needs a display: xvfb-run).</summary>
+''' <summary>The EPC QR code (Cmd11_QR) and the clipboard's files (Cmd12_Clipboard as another program copies them, and its dialog; needs a display, xvfb-run, and xclip).</summary>
 Public Class QrClipboardTests
 
     <Fact>
@@ -26,8 +25,18 @@ Public Class QrClipboardTests
     End Sub
 
     <Fact>
-    Public Sub ClipBoard_2Files_saves_an_image_as_jpeg_in_PathTemp()
-        Dim r = Clip(Sub() Clipboard.SetImage(New Bitmap(30, 20)))
+    Public Sub ClipBoard_2Files_gives_the_files_and_the_picture_that_another_program_copied()
+        Dim sDir = NewFolder()
+        IO.File.WriteAllText(sDir & "liste.txt", $"file://{sDir}a.txt{vbCrLf}file://{sDir}b%20c.pdf{vbCrLf}")
+        Dim r = Kopiert("text/uri-list", sDir & "liste.txt", AddressOf IxneLia.Cmd12_Clipboard.ClipBoard_2Files)
+        Assert.True(r.isOK)
+        Assert.Equal($"{sDir}a.txt;{sDir}b c.pdf", r.par2)
+        Assert.Equal("", r.par3)
+
+        Using b As New Bitmap(30, 20)
+            b.Save(sDir & "bild.png", Imaging.ImageFormat.Png)
+        End Using
+        r = Kopiert("image/png", sDir & "bild.png", AddressOf IxneLia.Cmd12_Clipboard.ClipBoard_2Files)
         Assert.True(r.isOK)
         Assert.Equal("", r.par2)
         Assert.StartsWith(IxneLia.cEinst.PathTemp, r.par3)
@@ -38,36 +47,50 @@ Public Class QrClipboardTests
     End Sub
 
     <Fact>
-    Public Sub ClipBoard_2Files_gives_copied_files_separated_by_semicolons()
-        Dim r = Clip(Sub() Clipboard.SetFileDropList(New StringCollection From {"/tmp/a.txt", "/tmp/b c.pdf"}))
-        Assert.True(r.isOK)
-        Assert.Equal("/tmp/a.txt;/tmp/b c.pdf", r.par2)
-        Assert.Equal("", r.par3)
-    End Sub
-
-    <Fact>
     Public Sub ClipBoard_2Files_says_when_the_clipboard_is_empty()
-        Dim r = Clip(Sub() Clipboard.Clear())
+        Dim r = Kopiert(Nothing, Nothing, AddressOf IxneLia.Cmd12_Clipboard.ClipBoard_2Files)
         Assert.False(r.isOK)
         Assert.Equal("Zwischenablage ist leer", r.ErrorMsg)
     End Sub
 
-    ''' <summary>Fills the clipboard and calls the job on one STA thread, as the host does. Mono's X11
-    ''' clipboard drops the data of the X atom BITMAP that its "Bitmap" format uses, so there the
-    ''' format gets an id of its own, under which Mono hands the image over as it does other objects.</summary>
-    Private Function Clip(fuellen As Action) As IxneLia.ixneLiaResult
-        Dim r As IxneLia.ixneLiaResult = Nothing
-        Dim t As New Threading.Thread(Sub()
-                                          If Type.GetType("Mono.Runtime") IsNot Nothing Then
-                                              GetType(DataFormats.Format).GetField("id", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-                                                  SetValue(DataFormats.GetFormat(DataFormats.Bitmap), DataFormats.GetFormat("IxneLia.Bitmap").Id)
-                                          End If
-                                          fuellen()
-                                          r = IxneLia.Cmd12_Clipboard.ClipBoard_2Files()
-                                      End Sub)
-        t.SetApartmentState(Threading.ApartmentState.STA)
-        t.Start()
-        t.Join()
-        Return r
+    <Fact>
+    Public Sub ClipBoard_2Files_Dlg_hands_back_the_files_on_Return_and_nothing_on_Escape()
+        Dim sDir = NewFolder()
+        IO.File.WriteAllText(sDir & "liste.txt", $"file://{sDir}a.txt{vbLf}")
+        ' Once the dialog shows (the first timer tick of its modal loop), xdotool gives it the X focus
+        ' (Xvfb has no window manager) and presses the key, as a user does.
+        Dim Dlg = Function(sKey As String) As IxneLia.ixneLiaResult
+                      Dim t As New Timer With {.Interval = 100, .Enabled = True}
+                      AddHandler t.Tick, Sub()
+                                             t.Stop()
+                                             Process.Start("xdotool", "search --sync --onlyvisible --name ^Zwischenablage$ windowfocus --sync key --window 0 " & sKey)
+                                         End Sub
+                      Return IxneLia.Cmd12_Clipboard.ClipBoard_2Files_Dlg()
+                  End Function
+        Dim r = Kopiert("text/uri-list", sDir & "liste.txt", Function() Dlg("Return"))
+        Assert.True(r.isOK)
+        Assert.Equal(sDir & "a.txt", r.par2)
+        Assert.False(Kopiert("text/uri-list", sDir & "liste.txt", Function() Dlg("Escape")).isOK)
+    End Sub
+
+    ''' <summary>Puts sFile on the X clipboard as sTarget from another process, as a user copies it
+    ''' (xclip, in the foreground as the clipboard's owner; none if sTarget is Nothing), then calls the
+    ''' job on an STA thread, as the host does, and ends xclip, which leaves the clipboard empty.</summary>
+    Private Function Kopiert(sTarget As String, sFile As String, job As Func(Of IxneLia.ixneLiaResult)) As IxneLia.ixneLiaResult
+        Dim p As Process = Nothing
+        If sTarget IsNot Nothing Then
+            p = Process.Start(New ProcessStartInfo("xclip", $"-quiet -selection clipboard -t {sTarget} -i ""{sFile}""") With {.UseShellExecute = False, .RedirectStandardError = True})
+            p.StandardError.ReadLine() ' "Waiting for selection requests": xclip owns the clipboard
+        End If
+        Try
+            Dim r As IxneLia.ixneLiaResult = Nothing
+            Dim t As New Threading.Thread(Sub() r = job()) With {.IsBackground = True}
+            t.SetApartmentState(Threading.ApartmentState.STA)
+            t.Start()
+            Assert.True(t.Join(60000), "the job did not return")
+            Return r
+        Finally
+            If p IsNot Nothing Then p.Kill() : p.WaitForExit()
+        End Try
     End Function
 End Class
