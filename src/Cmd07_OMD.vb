@@ -200,8 +200,8 @@ Public Class Cmd07_OMD
                 End If
                 ret = SaveToArtikelOMD(sLfNr, sIdentNr, xmlRet, omd, bPicDownload, ret)
                 ' This file is only written in debug mode or left over from an earlier run.
-                ' Otherwise the result of SaveToArtikelOMD stands.
-                If File_getSize(sFilePrefix) > 10 Then
+                ' Otherwise, or when saving reported an error, the result of SaveToArtikelOMD stands.
+                If File_getSize(sFilePrefix) > 10 And Len(ret.ErrorMsg) = 0 Then
                     ret.isOK = True
                 End If
 
@@ -478,6 +478,11 @@ Public Class Cmd07_OMD
                             omd.pictures = omd.pictures & vbCrLf & "<pictures>" & vbCrLf & sSaveInnerV & vbCrLf & "</pictures>"
                             artOMD.pictures = omd.pictures
                             artOMD.GetTime_pictures = Date.Now
+                            If bDeleteDoc = True AndAlso Not IsNothing(nodeRoot.Item("documents")) Then
+                                bDeleteDoc = False
+                                Dim tabDokPic As New Tab_ArtikelOMDDocuments
+                                Call tabDokPic.deleteByIdentNr(artOMD.IdentNr)
+                            End If
                             Call SaveToArtikelOMD_Pictures(artOMD, nodeBas, bPicDownload, sLfNr)
                             res.isOK = True
                         End If
@@ -486,8 +491,9 @@ Public Class Cmd07_OMD
                         sSaveInnerV = nodeBas.InnerXml
                         If Len(sSaveInnerV) Then
                             ' Existing documents for the article are deleted once, before the
-                            ' first documents node, so the list matches this response. Pictures
-                            ' are not deleted; they are matched by URL.
+                            ' first pictures or documents node of a response that has documents,
+                            ' so the list matches this response. Pictures are not deleted; they
+                            ' are matched by URL.
                             If bDeleteDoc = True Then
                                 bDeleteDoc = False
                                 Dim tabDok As New Tab_ArtikelOMDDocuments
@@ -1355,12 +1361,12 @@ Public Class Cmd07_OMD
 
                 Dim responses = client.Execute(request)
 
-                If statusCodeToken = 200 Then
+                If responses.StatusCode = 200 Then
                     sBody = responses.Content.ToString()
                     File_WriteAllText(sFileData, sBody, False)
                     bToken = True
                 Else
-                    DebugInfo_add("Statuscode: " & statusCodeToken & " " & responses.StatusDescription)
+                    DebugInfo_add("Statuscode: " & responses.StatusCode & " " & responses.StatusDescription)
                 End If
 
             End If

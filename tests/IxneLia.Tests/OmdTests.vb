@@ -89,6 +89,12 @@ Public Class OmdTests
         Assert.StartsWith("%PDF", IO.File.ReadAllText(d.Pfad & d.DateiName))
     End Sub
 
+    <Fact>
+    Public Sub A_PDF_among_the_pictures_is_kept_beside_the_documents()
+        Assert.True(Cmd07_OMD.OMD_GetByArtikelNr(LF, "OT-9", "CU15-100", "pictures,documents", False, False).isOK)
+        Assert.Equal(2L, Sql("SELECT COUNT(*) FROM ArtikelOMDDocuments WHERE IdentNr = 'OT-9' AND (url LIKE '%/montage.pdf' OR url LIKE '%/zeugnis.pdf')"))
+    End Sub
+
     ''' <summary>DNOptStdrdVK for an existing article: 0 the markup stays, 1 the selling price stays
     ''' (rescaled to the packing unit 1), 2 the selling price follows the list price.</summary>
     <Theory>
