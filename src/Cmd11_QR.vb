@@ -74,12 +74,14 @@ Public Class Cmd11_QR
 
             ' The width is 2 pixels per module plus 2×2 quiet-zone modules at 2 pixels each, which
             ' adds 8. For example, a 25x25 matrix gives a 58x58 bitmap.
-            Dim mImage = New Bitmap((mQrCode.Matrix.Width * 2) + 8, (mQrCode.Matrix.Height * 2) + 8)
-            Dim mGraphics = Graphics.FromImage(mImage)
-            mGraphicsRenderer.Draw(mGraphics, mQrCode.Matrix)
-            ' The file format does not come from the extension. A memory bitmap is written with
-            ' the PNG encoder.
-            mImage.Save(sFilename)
+            Using mImage = New Bitmap((mQrCode.Matrix.Width * 2) + 8, (mQrCode.Matrix.Height * 2) + 8)
+                Using mGraphics = Graphics.FromImage(mImage)
+                    mGraphicsRenderer.Draw(mGraphics, mQrCode.Matrix)
+                End Using
+                ' The file format does not come from the extension. A memory bitmap is written with
+                ' the PNG encoder.
+                mImage.Save(sFilename)
+            End Using
 
             If File_isExist(sFilename) Then
                 ret.par0 = "OK"
