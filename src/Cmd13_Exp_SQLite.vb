@@ -126,11 +126,11 @@ Public Class Cmd13_Exp_SQLite
     ''' </summary>
     Public Function ExpAdr() As ixneLiaResult
         Dim iRes As New ixneLiaResult
+        Dim connLite As SQLiteConnection = Nothing
         Try
             ' The bar runs over 5 steps. The address export reports steps 1, 2 and 4.
             Dim iProBar1Count As Integer = 5
             Dim bConnLiteIsOpen As Boolean = False
-            Dim connLite As SQLiteConnection = Nothing
 
             ' A file that survives the delete is usually held open elsewhere. The export stops
             ' with an error instead of adding tables to an existing file.
@@ -185,6 +185,7 @@ Public Class Cmd13_Exp_SQLite
             modGlobals.ProBar1_set("Kunden export ... abgeschlossen", 0, 0)
         Catch ex As Exception
             iRes.ErrorMsg = ex.Message
+            Conn_Close(connLite)
         End Try
         Return iRes
     End Function
@@ -332,6 +333,7 @@ Public Class Cmd13_Exp_SQLite
                     conn.Close()
                 Catch ex As Exception
                     msgError(ex, "")
+                    conn.Close()
                 End Try
             End Using
             If iCounterNew = 0 Then
@@ -755,10 +757,10 @@ Public Class Cmd13_Exp_SQLite
     ''' </summary>
     Public Function ExpMat(bTreeThumbnails As Boolean) As ixneLiaResult
         Dim iRes As New ixneLiaResult
+        Dim connLite As SQLiteConnection = Nothing
         Try
             Dim iProBar1Count As Integer = 5
             Dim bConnLiteIsOpen As Boolean = False
-            Dim connLite As SQLiteConnection = Nothing
 
             ' The flag is kept in a field because the thumbnail copy happens deep inside the tree
             ' recursion, and ZipAndUpload checks it again.
@@ -830,6 +832,7 @@ Public Class Cmd13_Exp_SQLite
             modGlobals.ProBar1_set("Artikel export ... abgeschlossen", 0, 0)
         Catch ex As Exception
             iRes.ErrorMsg = ex.Message
+            Conn_Close(connLite)
         End Try
         Return iRes
     End Function
@@ -841,6 +844,7 @@ Public Class Cmd13_Exp_SQLite
             Dim conn As OleDb.OleDbConnection = dbMaterial.getConnOleDB
             If Not IsNothing(conn) Then
                 Using oleDBComm As OleDbCommand = New OleDbCommand(sSQL, conn)
+                    Dim oTranslite As SQLiteTransaction = Nothing
                     Try
                         conn.Open()
                         Dim dr As OleDbDataReader = oleDBComm.ExecuteReader()
@@ -850,7 +854,7 @@ Public Class Cmd13_Exp_SQLite
                         ' check runs before the insert, so rows 1–9,999 go into the first commit,
                         ' and row 10,000 opens the second one. The remainder is committed after
                         ' the loop.
-                        Dim oTranslite As SQLiteTransaction = connLite.BeginTransaction()
+                        oTranslite = connLite.BeginTransaction()
                         While dr.Read()
                             iCounter += 1
                             If iCounter Mod 10000 = 0 Then
@@ -894,6 +898,7 @@ Public Class Cmd13_Exp_SQLite
                         conn.Close()
                     Catch ex As Exception
                         msgError(ex, "")
+                        If oTranslite IsNot Nothing AndAlso oTranslite.Connection IsNot Nothing Then oTranslite.Commit()
                     End Try
                 End Using
             End If
@@ -1012,10 +1017,11 @@ Public Class Cmd13_Exp_SQLite
                 ' The parameter exists only when the SQL above contains @LastIdentNr, which
                 ' happens on every page but the first.
                 If Len(sLastIdentNr) Then mySQLcomm.Parameters.AddWithValue("@LastIdentNr", sLastIdentNr)
+                Dim oTranslite As SQLiteTransaction = Nothing
                 Try
                     conn.Open()
                     Dim dr As MySqlDataReader = mySQLcomm.ExecuteReader()
-                    Dim oTranslite As SQLiteTransaction = connLite.BeginTransaction()
+                    oTranslite = connLite.BeginTransaction()
                     While dr.Read()
                         iCounterNew += 1
                         Dim mobArtikel As Mob_Artikel = New Mob_Artikel
@@ -1052,6 +1058,8 @@ Public Class Cmd13_Exp_SQLite
                     conn.Close()
                 Catch ex As Exception
                     msgError(ex, "")
+                    conn.Close()
+                    If oTranslite IsNot Nothing AndAlso oTranslite.Connection IsNot Nothing Then oTranslite.Commit()
                 End Try
             End Using
             ' An empty page ends the loop in ExpMat_Artikel_MySQL. This includes a page that
