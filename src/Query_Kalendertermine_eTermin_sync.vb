@@ -543,13 +543,14 @@ Public Class Query_Kalendertermine_eTermin_sync
 
         Try
             If ID = 0 Then
-                InsertSync()
+                bReturn = InsertSync()
             Else
                 Dim c As New Tab_eTermin_Sync(ID)
                 If c.NoMatch Then
-                    InsertSync()
+                    KalID = ID
+                    bReturn = InsertSync()
                 Else
-                    UpdateSync()
+                    bReturn = UpdateSync()
                 End If
             End If
         Catch ex As Exception
