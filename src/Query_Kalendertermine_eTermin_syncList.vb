@@ -38,7 +38,8 @@ Public Class Query_Kalendertermine_eTermin_syncList
             ' Clearing here means each Fill replaces the previous result instead of adding to it.
             Items.Clear()
             Dim SQL As String = SQL_getSelectStr(sFilter, sOrderBy, "")
-            Call Fill_MySQL_U(SQL)
+            OK = Fill_MySQL_U(SQL)
+            Fill_MySQL = OK
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
@@ -113,7 +114,8 @@ Public Class Query_Kalendertermine_eTermin_syncList
             OK = False
             Items.Clear()
             Dim SQL As String = SQL_getSelectStr(sFilter, sOrderBy, "")
-            Call Fill_Access_U(SQL)
+            OK = Fill_Access_U(SQL)
+            Fill_Access = OK
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
