@@ -1233,9 +1233,9 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
         Dim bErfolg As Boolean = False
         Try
 
-            ' Unlike the other operations, delete takes both the backend choice and the connection
-            ' from dbSet.
-            If dbSet.IsMySQL Then
+            ' Like the other operations, delete takes both the backend choice and the connection
+            ' from dbAdressen.
+            If dbAdressen.IsMySQL Then
                 bErfolg = DeleteByFilterMySQL(sFilter)
             Else
                 bErfolg = DeleteByFilterAccess(sFilter)
@@ -1255,7 +1255,7 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
         Try
 
             ' A connection of Nothing skips the delete silently, and the method returns False.
-            Dim conn As OleDbConnection = dbSet.getConnOleDB
+            Dim conn As OleDbConnection = dbAdressen.getConnOleDB
             If Not IsNothing(conn) Then
                 Using conn
 
@@ -1296,7 +1296,7 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
 
             ' As in the Access path, a missing connection makes the method return False without a
             ' message.
-            Dim conn As MySqlConnection = dbSet.getConnMySQL
+            Dim conn As MySqlConnection = dbAdressen.getConnMySQL
             If Not IsNothing(conn) Then
                 Using conn
 
