@@ -176,7 +176,7 @@ Public MustInherit Class Tab_AnlagenTypen_Base
     Public Sub New(ByVal _AnlTypeID As Integer)
         ' This constructor never throws. A failed lookup is reported through msgError and leaves
         ' NoMatch True, so callers must check NoMatch after New(id). If DB_Check_Init throws, no
-        ' read takes place and NoMatch keeps its initial False.
+        ' read takes place and NoMatch is set to True.
         Dim cf = "Sub Tab_AnlagenTypen.new "
         Try
             Call DB_Check_Init(Me.DBGrp)
@@ -188,6 +188,7 @@ Public MustInherit Class Tab_AnlagenTypen_Base
             Call Me.ReadByFilter(sFilter)
 
         Catch ex As Exception
+            Me.NoMatch = True
             msgError(ex)
         End Try
     End Sub
@@ -1619,7 +1620,7 @@ Public MustInherit Class Tab_AnlagenTypen_Base
         Try
             ' The backend is chosen at call time, and the matching private method builds and runs
             ' the DELETE.
-            If dbSet.IsMySQL = True Then
+            If dbAdressen.IsMySQL = True Then
                 bln = Me.DeleteByFilterMySQL(sFilter)
             Else
                 bln = Me.DeleteByFilterAccess(sFilter)
@@ -1640,7 +1641,7 @@ Public MustInherit Class Tab_AnlagenTypen_Base
         Dim bln As Boolean = False
 
         Try
-            Dim conn As OleDb.OleDbConnection = dbSet.getConnOleDB
+            Dim conn As OleDb.OleDbConnection = dbAdressen.getConnOleDB()
             If IsNothing(conn) = False Then
                 Using conn
                     ' sFilter goes to SQL_GetDelStr as text, as in ReadByFilter. Literal values
@@ -1683,7 +1684,7 @@ Public MustInherit Class Tab_AnlagenTypen_Base
         Dim bln As Boolean = False
 
         Try
-            Dim conn As MySql.Data.MySqlClient.MySqlConnection = dbSet.getConnMySQL
+            Dim conn As MySql.Data.MySqlClient.MySqlConnection = dbAdressen.getConnMySQL()
             If IsNothing(conn) = False Then
                 Using conn
                     ' The filter text becomes part of the statement as given, so it must be
