@@ -47,6 +47,7 @@ Public MustInherit Class Tab_ArtikelBilderList_Base
             Else
                 bRet = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = bRet
 
         Catch ex As Exception
             msgError(ex, "")
@@ -81,7 +82,7 @@ Public MustInherit Class Tab_ArtikelBilderList_Base
                 strSQL &= " ORDER BY " & sOrderBy
             End If
 
-            Fill_MySQL_U(strSQL)
+            bRet = Fill_MySQL_U(strSQL)
 
         Catch ex As Exception
             msgError(ex, "")
@@ -151,7 +152,7 @@ Public MustInherit Class Tab_ArtikelBilderList_Base
                 strSQL &= " ORDER BY " & sOrderBy
             End If
 
-            Fill_Access_U(strSQL)
+            bRet = Fill_Access_U(strSQL)
 
         Catch ex As Exception
             msgError(ex, "")
