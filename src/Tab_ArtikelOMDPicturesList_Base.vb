@@ -35,6 +35,7 @@ Public MustInherit Class Tab_ArtikelOMDPicturesList_Base
             Else
                 result = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = result
         Catch ex As Exception
             msgError(ex, "")
         End Try
