@@ -45,6 +45,7 @@ Public MustInherit Class Tab_ArtikelTreeArtikelList_Base
             Else
                 bRet = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = bRet
         Catch ex As Exception
             msgError(ex, "")
         End Try
