@@ -415,7 +415,7 @@ Public MustInherit Class Tab_ArtikelTreeArtikel_Base
         Try
             ' sFilter is required. It is placed after WHERE unchanged, so an empty value gives an
             ' invalid statement and the call returns False.
-            If dbSet.IsMySQL Then
+            If dbMaterial.IsMySQL Then
                 bRet = DeleteByFilterMySQL(sFilter)
             Else
                 bRet = DeleteByFilterAccess(sFilter)
@@ -431,7 +431,7 @@ Public MustInherit Class Tab_ArtikelTreeArtikel_Base
         Dim bRet As Boolean = False
 
         Try
-            Dim dbConnection As OleDbConnection = dbSet.getConnOleDB
+            Dim dbConnection As OleDbConnection = dbMaterial.getConnOleDB
             If Not IsNothing(dbConnection) Then
 
                 Using (dbConnection)
@@ -468,7 +468,7 @@ Public MustInherit Class Tab_ArtikelTreeArtikel_Base
         Dim bRet As Boolean = False
 
         Try
-            Dim dbConnection As MySqlConnection = dbSet.getConnMySQL
+            Dim dbConnection As MySqlConnection = dbMaterial.getConnMySQL
             If Not IsNothing(dbConnection) Then
 
                 Using (dbConnection)
