@@ -412,7 +412,7 @@ Public MustInherit Class Tab_ArtikelTree_Base
         Dim sFunc As String = "Function Tab_ArtikelTree.DeleteByFilter "
         Dim bReturn As Boolean = False
         Try
-            If (dbSet.IsMySQL) Then
+            If (dbMaterial.IsMySQL) Then
                 bReturn = DeleteByFilterMySQL(sFilter)
             Else
                 bReturn = DeleteByFilterAccess(sFilter)
@@ -429,7 +429,7 @@ Public MustInherit Class Tab_ArtikelTree_Base
         Dim sFunc As String = "Function Tab_ArtikelTree.DeleteByFilterAccess "
         Dim bReturn As Boolean = False
         Try
-            Dim conn As OleDb.OleDbConnection = dbSet.getConnOleDB()
+            Dim conn As OleDb.OleDbConnection = dbMaterial.getConnOleDB()
             If Not IsNothing(conn) Then
                 Using conn
                     Dim strSql As String = SQL_GetDelStr(TableName, sFilter)
@@ -459,7 +459,7 @@ Public MustInherit Class Tab_ArtikelTree_Base
         Dim sFunc As String = "Function Tab_ArtikelTree.DeleteByFilterMySQL "
         Dim bReturn As Boolean = False
         Try
-            Dim conn As MySql.Data.MySqlClient.MySqlConnection = dbSet.getConnMySQL()
+            Dim conn As MySql.Data.MySqlClient.MySqlConnection = dbMaterial.getConnMySQL()
             If Not IsNothing(conn) Then
                 Using conn
                     Dim strSql As String = SQL_GetDelStr(TableName, sFilter)
