@@ -1227,7 +1227,7 @@ Public MustInherit Class Tab_Artikel_Base
         Dim errLoc As String = "Function Tab_Artikel.DeleteByFilter "
         Dim bRC As Boolean = False
         Try
-            If modGlobals.dbSet.IsMySQL = True Then
+            If modGlobals.dbMaterial.IsMySQL = True Then
                 bRC = Me.DeleteByFilterMySQL(sFilter)
             Else
                 bRC = Me.DeleteByFilterAccess(sFilter)
@@ -1246,7 +1246,7 @@ Public MustInherit Class Tab_Artikel_Base
         Dim errLoc As String = "Function Tab_Artikel.DeleteByFilterMySQL "
         Dim bRC As Boolean = False
         Try
-            Using conn As OleDb.OleDbConnection = modGlobals.dbSet.getConnOleDB
+            Using conn As OleDb.OleDbConnection = modGlobals.dbMaterial.getConnOleDB
                 If IsNothing(conn) Then
                 Else
                     ' The filter goes to SQL_GetDelStr unchanged.
@@ -1282,7 +1282,7 @@ Public MustInherit Class Tab_Artikel_Base
         Dim errLoc As String = "Function Tab_Artikel.DeleteByFilterAccess "
         Dim bRC As Boolean = False
         Try
-            Using conn As MySql.Data.MySqlClient.MySqlConnection = modGlobals.dbSet.getConnMySQL
+            Using conn As MySql.Data.MySqlClient.MySqlConnection = modGlobals.dbMaterial.getConnMySQL
                 If IsNothing(conn) Then
                 Else
                     ' The filter goes to SQL_GetDelStr unchanged.
