@@ -159,6 +159,7 @@ Public MustInherit Class Tab_Auftrag_Base
 		Dim sSub As String = "Function Tab_Auftrag.Read "
 
 		Try
+			Init(sBelegart)
 			Nr = _Nr
 			Dim sFilter = "Nr = " & Nr
 			Call ReadByFilter(sFilter, "")
