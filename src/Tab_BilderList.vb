@@ -68,7 +68,8 @@ Public MustInherit Class Tab_BilderList_Base
             If Len(sOrderBy) Then
                 strFrom &= " ORDER BY " & sOrderBy
             End If
-            Fill_MySQL_U(strFrom)
+            bAnswer = Fill_MySQL_U(strFrom)
+            OK = bAnswer
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -127,7 +128,8 @@ Public MustInherit Class Tab_BilderList_Base
             If Len(sOrderBy) Then
                 strFrom &= " ORDER BY " & sOrderBy
             End If
-            Fill_Access_U(strFrom)
+            bAnswer = Fill_Access_U(strFrom)
+            OK = bAnswer
         Catch ex As Exception
             msgError(ex, "")
         End Try
