@@ -620,7 +620,7 @@ Public MustInherit Class Tab_DokumentDateien_Base
         Dim msg As String = "Function Tab_DokumentDateien.DeleteByFilter "
         Dim res As Boolean = False
         Try
-            If dbSet.IsMySQL Then
+            If dbBriefe.IsMySQL Then
                 res = DeleteByFilterMySQL(sFilter)
             Else
                 res = DeleteByFilterAccess(sFilter)
@@ -636,7 +636,7 @@ Public MustInherit Class Tab_DokumentDateien_Base
         Dim msg As String = "Function Tab_DokumentDateien.DeleteByFilterMySQL "
         Dim res As Boolean = False
         Try
-            Using cnn As OleDb.OleDbConnection = dbSet.getConnOleDB()
+            Using cnn As OleDb.OleDbConnection = dbBriefe.getConnOleDB()
                 If Not IsNothing(cnn) Then
                     ' Returns True once the statement runs, even when no row matched the filter.
                     Dim insSQL As String = "Delete from " & TableName & " where " & sFilter
@@ -667,7 +667,7 @@ Public MustInherit Class Tab_DokumentDateien_Base
         Dim msg As String = "Function Tab_DokumentDateien.DeleteByFilterAccess "
         Dim res As Boolean = False
         Try
-            Using cnn As MySql.Data.MySqlClient.MySqlConnection = dbSet.getConnMySQL()
+            Using cnn As MySql.Data.MySqlClient.MySqlConnection = dbBriefe.getConnMySQL()
                 If Not IsNothing(cnn) Then
                     Dim insSQL As String = "Delete  from " & TableName & " where " & sFilter
                     Using cmd As New MySql.Data.MySqlClient.MySqlCommand(insSQL, cnn)
