@@ -555,7 +555,7 @@ Public MustInherit Class Tab_FrmFld_Base
         Dim ret As Boolean = False
 
         Try
-            If dbSet.IsMySQL Then
+            If dbBriefe.IsMySQL Then
                 ret = DeleteByFilterMySQL(sFilter)
             Else
                 ret = DeleteByFilterAccess(sFilter)
@@ -573,7 +573,7 @@ Public MustInherit Class Tab_FrmFld_Base
         Dim ret As Boolean = False
 
         Try
-            connAccess = dbSet.getConnOleDB
+            connAccess = dbBriefe.getConnOleDB
             If Not IsNothing(connAccess) Then
                 Using connAccess
                     strDelete = SQL_GetDelStr(TableName, sFilter)
@@ -608,7 +608,7 @@ Public MustInherit Class Tab_FrmFld_Base
         Dim ret As Boolean = False
 
         Try
-            connMySQL = dbSet.getConnMySQL()
+            connMySQL = dbBriefe.getConnMySQL()
             If Not IsNothing(connMySQL) Then
                 Using connMySQL
                     strDelete = SQL_GetDelStr(TableName, sFilter)
