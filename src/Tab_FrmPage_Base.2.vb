@@ -408,7 +408,7 @@ Public MustInherit Class Tab_FrmPage_Base
 
         DeleteByFilter = False
         Try
-            If (dbSet.IsMySQL) Then
+            If (dbBriefe.IsMySQL) Then
                 DeleteByFilter = DeleteByFilterMySQL(sFilter)
             Else
                 DeleteByFilter = DeleteByFilterAccess(sFilter)
@@ -422,7 +422,7 @@ Public MustInherit Class Tab_FrmPage_Base
         Const sFuncName As String = "Function Tab_FrmPage.DeleteByFilterMySQL "
         DeleteByFilterAccess = False
         Try
-            Dim dbConn As OleDbConnection = dbSet.getConnOleDB
+            Dim dbConn As OleDbConnection = dbBriefe.getConnOleDB
             If (IsNothing(dbConn)) Then Return False
             Using dbConn
                 Dim sSQL As String = SQL_GetDelStr(TableName, sFilter)
@@ -450,7 +450,7 @@ Public MustInherit Class Tab_FrmPage_Base
         Const sFuncName As String = "Function Tab_FrmPage.DeleteByFilterAccess "
         DeleteByFilterMySQL = False
         Try
-            Dim dbConn As MySqlConnection = dbSet.getConnMySQL
+            Dim dbConn As MySqlConnection = dbBriefe.getConnMySQL
             If (IsNothing(dbConn)) Then Return False
             Using dbConn
                 Dim sSQL As String = SQL_GetDelStr(TableName, sFilter)
