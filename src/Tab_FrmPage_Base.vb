@@ -74,7 +74,8 @@ Public MustInherit Class Tab_FrmPageList_Base
                 mySQL = mySQL & " ORDER BY " & sOrderBy
             End If
 
-            Fill_MySQL_U(mySQL)
+            myErg = Fill_MySQL_U(mySQL)
+            OK = myErg
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -137,7 +138,8 @@ Public MustInherit Class Tab_FrmPageList_Base
                 mySQL = mySQL & " ORDER BY " & sOrderBy
             End If
 
-            Fill_Access_U(mySQL)
+            myErg = Fill_Access_U(mySQL)
+            OK = myErg
         Catch ex As Exception
             msgError(ex, "")
         End Try
