@@ -528,7 +528,7 @@ Public MustInherit Class Tab_Frm_Base
         Const rNam As String = "Function Tab_Frm.DeleteByFilter "
         Dim bOK As Boolean = False
         Try
-            If dbSet.IsMySQL Then
+            If dbBriefe.IsMySQL Then
                 bOK = DeleteByFilterMySQL(sFilter)
             Else
                 bOK = DeleteByFilterAccess(sFilter)
@@ -546,7 +546,7 @@ Public MustInherit Class Tab_Frm_Base
         Const rNam As String = "Function Tab_Frm.DeleteByFilterMySQL "
         Dim bOK As Boolean = False
         Try
-            Dim conn As OleDbConnection = dbSet.getConnOleDB()
+            Dim conn As OleDbConnection = dbBriefe.getConnOleDB()
 
             If IsNothing(conn) Then Return bOK
 
@@ -579,7 +579,7 @@ Public MustInherit Class Tab_Frm_Base
         Const rNam As String = "Function Tab_Frm.DeleteByFilterAccess "
         Dim bOK As Boolean = False
         Try
-            Dim conn As MySqlConnection = dbSet.getConnMySQL()
+            Dim conn As MySqlConnection = dbBriefe.getConnMySQL()
 
             If IsNothing(conn) Then Return bOK
 
