@@ -63,7 +63,8 @@ Public MustInherit Class Tab_INIList_Base
             If c_len(sFilter) Then SQL = SQL & " WHERE " & sFilter
 
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
-            Fill_MySQL_U(SQL)
+            rc = Fill_MySQL_U(SQL)
+            Me.OK = rc
 
         Catch ex As Exception
             msgError(ex, "")
@@ -118,7 +119,8 @@ Public MustInherit Class Tab_INIList_Base
             If c_len(sFilter) Then SQL = SQL & " WHERE " & sFilter
 
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
-            Fill_Access_U(SQL)
+            rc = Fill_Access_U(SQL)
+            Me.OK = rc
 
         Catch ex As Exception
             msgError(ex, "")
