@@ -79,7 +79,8 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
             If c_len(sFilter) <> 0 Then sSQL = sSQL & " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then sSQL = sSQL & " ORDER BY " & sOrderBy
 
-            Fill_MySQL_U(sSQL)
+            bRet = Fill_MySQL_U(sSQL)
+            OK = bRet
 
         Catch ex As Exception
             msgError(ex, "")
@@ -148,7 +149,8 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
             If c_len(sFilter) <> 0 Then sSQL = sSQL & " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then sSQL = sSQL & " ORDER BY " & sOrderBy
 
-            Fill_Access_U(sSQL)
+            bRet = Fill_Access_U(sSQL)
+            OK = bRet
 
         Catch ex As Exception
             msgError(ex, "")
