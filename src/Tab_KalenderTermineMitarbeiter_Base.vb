@@ -18,6 +18,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     Public Property NoMatch As Boolean = False
     Public Property KalID As Integer = 0
     Public Property MitarbeiterNr As Integer = 0
+    Private mStoredMitarbeiterNr As Integer = 0
 
 
 
@@ -199,6 +200,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 
                 KalID = Col_int(dr, "KalID")
                 MitarbeiterNr = Col_int(dr, "MitarbeiterNr")
+                mStoredMitarbeiterNr = MitarbeiterNr
 
                 NoMatch = False
 
@@ -225,6 +227,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 
                 KalID = Col_int(dr, "KalID")
                 MitarbeiterNr = Col_int(dr, "MitarbeiterNr")
+                mStoredMitarbeiterNr = MitarbeiterNr
 
                 NoMatch = False
 
@@ -284,6 +287,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
                         cmd.ExecuteScalar()
                         conn.Close()
                         bRet = True
+                        mStoredMitarbeiterNr = MitarbeiterNr
                     Catch ex As Exception
                         ' Closes the connection before reporting, so it is not held open while
                         ' msgError runs.
@@ -314,6 +318,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
                         cmd.ExecuteScalar()
                         conn.Close()
                         bRet = True
+                        mStoredMitarbeiterNr = MitarbeiterNr
                     Catch ex As Exception
                         If conn.State <> ConnectionState.Closed Then conn.Close()
                         msgError(ex, "")
@@ -356,9 +361,9 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
             Dim conn As OleDb.OleDbConnection = dbAdressen.getConnOleDB
             If IsNothing(conn) Then Exit Try
             Using (conn)
-                ' The WHERE key is concatenated from the current KalID and MitarbeiterNr. Only the
-                ' SET value goes through a parameter.
-                Dim cmdStr = "UPDATE " & TableName & " SET " & " [MitarbeiterNr] = ? " & " WHERE KalID = " & KalID & " and MitarbeiterNr = " & MitarbeiterNr
+                ' The WHERE key is concatenated from the current KalID and the last read or written
+                ' MitarbeiterNr. Only the SET value goes through a parameter.
+                Dim cmdStr = "UPDATE " & TableName & " SET " & " [MitarbeiterNr] = ? " & " WHERE KalID = " & KalID & " and MitarbeiterNr = " & mStoredMitarbeiterNr
                 Using cmd As New OleDb.OleDbCommand(cmdStr, conn)
                     cmd.Parameters.Add("@MitarbeiterNr", OleDb.OleDbType.Integer).Value = MitarbeiterNr
                     Try
@@ -366,6 +371,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
                         cmd.ExecuteScalar()
                         conn.Close()
                         bRet = True
+                        mStoredMitarbeiterNr = MitarbeiterNr
                     Catch ex As Exception
                         If conn.State <> ConnectionState.Closed Then conn.Close()
                         msgError(ex, "")
@@ -386,8 +392,8 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
             If IsNothing(conn) Then Exit Try
             Using (conn)
                 ' Same key rule as the Access variant: the WHERE part is built from the current
-                ' property values.
-                Dim cmdStr = "UPDATE " & TableName & " SET " & " `MitarbeiterNr`=@MitarbeiterNr " & " WHERE KalID = " & KalID & " and MitarbeiterNr = " & MitarbeiterNr
+                ' KalID and the last read or written MitarbeiterNr.
+                Dim cmdStr = "UPDATE " & TableName & " SET " & " `MitarbeiterNr`=@MitarbeiterNr " & " WHERE KalID = " & KalID & " and MitarbeiterNr = " & mStoredMitarbeiterNr
                 Using cmd As New MySql.Data.MySqlClient.MySqlCommand(cmdStr, conn)
                     cmd.Parameters.AddWithValue("@MitarbeiterNr", MitarbeiterNr)
                     Try
@@ -395,6 +401,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
                         cmd.ExecuteScalar()
                         conn.Close()
                         bRet = True
+                        mStoredMitarbeiterNr = MitarbeiterNr
                     Catch ex As Exception
                         If conn.State <> ConnectionState.Closed Then conn.Close()
                         msgError(ex, "")
