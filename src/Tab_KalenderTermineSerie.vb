@@ -79,7 +79,8 @@ Public MustInherit Class Tab_KalenderTermineSerieList_Base
                 sSql = sSql & " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_MySQL_U(sSql)
+            Fill_MySQL = Fill_MySQL_U(sSql)
+            OK = Fill_MySQL
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
@@ -150,7 +151,8 @@ Public MustInherit Class Tab_KalenderTermineSerieList_Base
                 sSql = sSql & " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_Access_U(sSql)
+            Fill_Access = Fill_Access_U(sSql)
+            OK = Fill_Access
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
