@@ -479,7 +479,7 @@ Public MustInherit Class Tab_KalenderTermineSerieExceptions_Base
         Dim subname As String = "Function Tab_KalenderTermineSerieExceptions.DeleteByFilter "
         Dim bOK As Boolean = False
         Try
-            If dbSet.IsMySQL Then
+            If dbAdressen.IsMySQL Then
                 bOK = DeleteByFilterMySQL(sFilter)
             Else
                 bOK = DeleteByFilterAccess(sFilter)
@@ -497,7 +497,7 @@ Public MustInherit Class Tab_KalenderTermineSerieExceptions_Base
         Dim subname As String = "Function Tab_KalenderTermineSerieExceptions.DeleteByFilterMySQL "
         Dim bOK As Boolean = False
         Try
-            Dim conn As OleDb.OleDbConnection = dbSet.getConnOleDB
+            Dim conn As OleDb.OleDbConnection = dbAdressen.getConnOleDB
             If IsNothing(conn) Then Exit Try
 
             Using conn
@@ -526,7 +526,7 @@ Public MustInherit Class Tab_KalenderTermineSerieExceptions_Base
         Dim subname As String = "Function Tab_KalenderTermineSerieExceptions.DeleteByFilterAccess "
         Dim bOK As Boolean = False
         Try
-            Dim conn As MySql.Data.MySqlClient.MySqlConnection = dbSet.getConnMySQL
+            Dim conn As MySql.Data.MySqlClient.MySqlConnection = dbAdressen.getConnMySQL
             If IsNothing(conn) Then Exit Try
 
             Using conn
