@@ -54,6 +54,7 @@ Public MustInherit Class Tab_KalenderTermineSerie_Base
             Dim Filter As String = "KalID = " & KalID
             ReadByFilter(Filter, "")
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub
