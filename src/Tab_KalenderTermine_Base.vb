@@ -79,6 +79,7 @@ Public MustInherit Class Tab_KalenderTermine_Base
 
       Catch ex As Exception
          ' Errors are only reported, so the constructor never throws. Check NoMatch afterwards.
+         NoMatch = True
          modSonst.msgError(ex, "")
       End Try
    End Sub
