@@ -438,8 +438,12 @@ Public MustInherit Class Tab_Kdn_Base
                         " [Tel2] = ?," &
                         " [Tel3] = ?," &
                         " [Tel4] = ?," &
+                        " [Fax] = ?," &
                         " [Bemerkungen] = ?," &
-                        " [Hinweis] = ?  " &
+                        " [Hinweis] = ?," &
+                        " [MwSt] = ?," &
+                        " [KzMwStAnwenden] = ?," &
+                        " [ArtikelTreeID] = ?  " &
                         "WHERE Nr = " & Nr
                     Using sCmd = New OleDbCommand(sSQL, cn)
                         sCmd.Parameters.Add("@Nr", OleDbType.Integer).Value = Nr
@@ -457,8 +461,12 @@ Public MustInherit Class Tab_Kdn_Base
                         sCmd.Parameters.Add("@Tel2", OleDbType.VarChar).Value = modAf.c_left(Tel2, 50)
                         sCmd.Parameters.Add("@Tel3", OleDbType.VarChar).Value = modAf.c_left(Tel3, 50)
                         sCmd.Parameters.Add("@Tel4", OleDbType.VarChar).Value = modAf.c_left(Tel4, 50)
+                        sCmd.Parameters.Add("@Fax", OleDbType.VarChar).Value = modAf.c_left(Fax, 50)
                         sCmd.Parameters.Add("@Bemerkungen", OleDbType.LongVarChar).Value = Bemerkungen
                         sCmd.Parameters.Add("@Hinweis", OleDbType.LongVarChar).Value = Hinweis
+                        sCmd.Parameters.Add("@MwSt", OleDbType.Double).Value = MwSt
+                        sCmd.Parameters.Add("@KzMwStAnwenden", OleDbType.Boolean).Value = KzMwStAnwenden
+                        sCmd.Parameters.Add("@ArtikelTreeID", OleDbType.Integer).Value = ArtikelTreeID
 
                         Try
                             cn.Open()
@@ -506,8 +514,12 @@ Public MustInherit Class Tab_Kdn_Base
                         " `Tel2`=@Tel2," &
                         " `Tel3`=@Tel3," &
                         " `Tel4`=@Tel4," &
+                        " `Fax`=@Fax," &
                         " `Bemerkungen`=@Bemerkungen," &
-                        " `Hinweis`=@Hinweis  " &
+                        " `Hinweis`=@Hinweis," &
+                        " `MwSt`=@MwSt," &
+                        " `KzMwStAnwenden`=@KzMwStAnwenden," &
+                        " `ArtikelTreeID`=@ArtikelTreeID  " &
                         "WHERE Nr = " & Nr
                     Using sCmd = New MySqlCommand(sSQL, cn)
                         sCmd.Parameters.AddWithValue("@Nr", Nr)
@@ -525,8 +537,12 @@ Public MustInherit Class Tab_Kdn_Base
                         sCmd.Parameters.AddWithValue("@Tel2", modAf.c_left(Tel2, 50))
                         sCmd.Parameters.AddWithValue("@Tel3", modAf.c_left(Tel3, 50))
                         sCmd.Parameters.AddWithValue("@Tel4", modAf.c_left(Tel4, 50))
+                        sCmd.Parameters.AddWithValue("@Fax", modAf.c_left(Fax, 50))
                         sCmd.Parameters.AddWithValue("@Bemerkungen", Bemerkungen)
                         sCmd.Parameters.AddWithValue("@Hinweis", Hinweis)
+                        sCmd.Parameters.AddWithValue("@MwSt", MwSt)
+                        sCmd.Parameters.AddWithValue("@KzMwStAnwenden", KzMwStAnwenden)
+                        sCmd.Parameters.AddWithValue("@ArtikelTreeID", ArtikelTreeID)
                         Try
                             cn.Open()
                             sCmd.ExecuteScalar()
