@@ -755,7 +755,13 @@ Public MustInherit Class Tab_LF_Base
             Using cnACCESS = dbAdressen.getConnOleDB
                 If IsNothing(cnACCESS) Then Exit Function
                 Dim sSql As String = "UPDATE " & TableName &
-                " SET  [Grp] = ?, [Kennzeichen] = ?, [SupplierId] = ?, [SupplierText] = ?, [OMD_Client_ID] = ?, [OMD_Client_Secret] = ?, [OMD_Passwort] = ?, [OMD_Benutzer] = ?, [OMD_Token] = ?, [OMD_Grant_type] = ?, [OMD_scope] = ? " &
+                " SET  [Grp] = ?, [Kennzeichen] = ?, [SupplierId] = ?, [SupplierText] = ?, [StdKostenart] = ?, [Matchcode] = ?, [Ansprechpartner] = ?, [Name1] = ?, [Name2] = ?, [Name3] = ?, [P-PLZ] = ?, " &
+                "[P-Ort] = ?, [Straße] = ?, [S-PLZ] = ?, [S-Ort] = ?, [Bemerkungen] = ?, [Info1] = ?, [Info2] = ?, [Info3] = ?, [BLZ] = ?, [Konto] = ?, [Skontosatz1] = ?, [Skontosatz2] = ?, [Skontotage1] = ?, " &
+                "[Skontotage2] = ?, [ZahlZiel] = ?, [KundenNr] = ?, [KzNotUmsatz] = ?, [Tel1] = ?, [Tel2] = ?, [Tel3] = ?, [Tel4] = ?, [Fax] = ?, [www] = ?, [Anrede] = ?, [Postfach] = ?, [SteuerNr] = ?, [DatFreistellungVon] = ?, [DatFreistellungBis] = ?, [SicherheitsNr] = ?, [Briefanrede] = ?, [Fibu-Konto] = ?, " &
+                "[UGLFTP_PerIxneLia] = ?, [UGLFTP_Server] = ?, [UGLFTP_SSL] = ?, [UGLFTP_Benutzer] = ?, [UGLFTP_Passwort] = ?, [UGLFTP_PfadSenden] = ?, [UGLFTP_PfadEmpfangen] = ?, [UGLFTP_PfadDatanorm] = ?, [URLDatanorm] = ?, " &
+                "[URLUGL] = ?, [URLNAME] = ?, [URLKENNWORT] = ?, [URLArtikelInfo] = ?, [DatanormParentLFNr] = ?, [KzBankeinzug] = ?, [IDS_ADL_Support] = ?, [IDS_WKS_Support] = ?, [IDS_WKE_Support] = ?, [IDS_HLS_Support] = ?, [IDS_AS_Support] = ?, [IDS_URL] = ?, [IDS_HookUrl] = ?, [IDS_BrowserExtern] = ?, [IDS_BrowserPfad] = ?, [IDS_AuftragNrStattBestellNr] = ?, " &
+                "[IDS_EigeneAnmeldung] = ?, [IDS_Version] = ?, [OCI_Support] = ?, [OCI_CompanyID] = ?, [OCI_OrganizationID] = ?, [OCI_PostUrl] = ?, [OCI_HookUrl] = ?, [IBAN] = ?, [BIC] = ?, [UGLImpAnsi] = ?, [ZUGFeRDFTP_Pfad] = ?, [UGLLangtextAusStamm] = ?, [UGLJumboAls1Pos] = ?, [UGLVer] = ?, [ErloesGrp] = ?, [OMD_Support] = ?, [OMD_UrlToken] = ?, [OMD_Url] = ?, [OMD_LFGrp] = ?, " &
+                "[OMD_Client_ID] = ?, [OMD_Client_Secret] = ?, [OMD_Passwort] = ?, [OMD_Benutzer] = ?, [OMD_Token] = ?, [OMD_Grant_type] = ?, [OMD_scope] = ? " &
                 " WHERE Nr = " & Nr
                 Using myCMD = New OleDbCommand(sSql, cnACCESS)
 
@@ -763,6 +769,88 @@ Public MustInherit Class Tab_LF_Base
                     myCMD.Parameters.Add("@Kennzeichen", OleDb.OleDbType.VarChar).Value = c_left(Kennzeichen, 4)
                     myCMD.Parameters.Add("@SupplierId", OleDb.OleDbType.Double).Value = SupplierId
                     myCMD.Parameters.Add("@SupplierText", OleDb.OleDbType.VarChar).Value = c_left(SupplierText, 250)
+                    myCMD.Parameters.Add("@StdKostenart", OleDb.OleDbType.Integer).Value = StdKostenart
+                    myCMD.Parameters.Add("@Matchcode", OleDb.OleDbType.VarChar).Value = c_left(Matchcode, 30)
+                    myCMD.Parameters.Add("@Ansprechpartner", OleDb.OleDbType.VarChar).Value = c_left(Ansprechpartner, 40)
+                    myCMD.Parameters.Add("@Name1", OleDb.OleDbType.VarChar).Value = c_left(Name1, 40)
+                    myCMD.Parameters.Add("@Name2", OleDb.OleDbType.VarChar).Value = c_left(Name2, 40)
+                    myCMD.Parameters.Add("@Name3", OleDb.OleDbType.VarChar).Value = c_left(Name3, 40)
+                    myCMD.Parameters.Add("@PPLZ", OleDb.OleDbType.VarChar).Value = c_left(PPLZ, 10)
+                    myCMD.Parameters.Add("@POrt", OleDb.OleDbType.VarChar).Value = c_left(POrt, 40)
+                    myCMD.Parameters.Add("@Strasse", OleDb.OleDbType.VarChar).Value = c_left(Strasse, 40)
+                    myCMD.Parameters.Add("@SPLZ", OleDb.OleDbType.VarChar).Value = c_left(SPLZ, 10)
+                    myCMD.Parameters.Add("@SOrt", OleDb.OleDbType.VarChar).Value = c_left(SOrt, 40)
+                    myCMD.Parameters.Add("@Bemerkungen", OleDb.OleDbType.LongVarChar).Value = Bemerkungen
+                    myCMD.Parameters.Add("@Info1", OleDb.OleDbType.VarChar).Value = c_left(Info1, 40)
+                    myCMD.Parameters.Add("@Info2", OleDb.OleDbType.VarChar).Value = c_left(Info2, 40)
+                    myCMD.Parameters.Add("@Info3", OleDb.OleDbType.VarChar).Value = c_left(Info3, 40)
+                    myCMD.Parameters.Add("@BLZ", OleDb.OleDbType.VarChar).Value = c_left(BLZ, 8)
+                    myCMD.Parameters.Add("@Konto", OleDb.OleDbType.VarChar).Value = c_left(Konto, 15)
+                    myCMD.Parameters.Add("@Skontosatz1", OleDb.OleDbType.Double).Value = Skontosatz1
+                    myCMD.Parameters.Add("@Skontosatz2", OleDb.OleDbType.Double).Value = Skontosatz2
+                    myCMD.Parameters.Add("@Skontotage1", OleDb.OleDbType.Integer).Value = Skontotage1
+                    myCMD.Parameters.Add("@Skontotage2", OleDb.OleDbType.Integer).Value = Skontotage2
+                    myCMD.Parameters.Add("@ZahlZiel", OleDb.OleDbType.Integer).Value = ZahlZiel
+                    myCMD.Parameters.Add("@KundenNr", OleDb.OleDbType.VarChar).Value = c_left(KundenNr, 30)
+                    myCMD.Parameters.Add("@KzNotUmsatz", OleDb.OleDbType.Boolean).Value = KzNotUmsatz
+                    myCMD.Parameters.Add("@Tel1", OleDb.OleDbType.VarChar).Value = c_left(Tel1, 50)
+                    myCMD.Parameters.Add("@Tel2", OleDb.OleDbType.VarChar).Value = c_left(Tel2, 50)
+                    myCMD.Parameters.Add("@Tel3", OleDb.OleDbType.VarChar).Value = c_left(Tel3, 50)
+                    myCMD.Parameters.Add("@Tel4", OleDb.OleDbType.VarChar).Value = c_left(Tel4, 50)
+                    myCMD.Parameters.Add("@Fax", OleDb.OleDbType.VarChar).Value = c_left(Fax, 50)
+                    myCMD.Parameters.Add("@www", OleDb.OleDbType.LongVarChar).Value = www
+                    myCMD.Parameters.Add("@Anrede", OleDb.OleDbType.VarChar).Value = c_left(Anrede, 40)
+                    myCMD.Parameters.Add("@Postfach", OleDb.OleDbType.VarChar).Value = c_left(Postfach, 40)
+                    myCMD.Parameters.Add("@SteuerNr", OleDb.OleDbType.VarChar).Value = c_left(SteuerNr, 20)
+                    CmdPars_AddDate(myCMD, "DatFreistellungVon", DatFreistellungVon)
+                    CmdPars_AddDate(myCMD, "DatFreistellungBis", DatFreistellungBis)
+                    myCMD.Parameters.Add("@SicherheitsNr", OleDb.OleDbType.VarChar).Value = c_left(SicherheitsNr, 20)
+                    myCMD.Parameters.Add("@Briefanrede", OleDb.OleDbType.VarChar).Value = c_left(Briefanrede, 80)
+                    myCMD.Parameters.Add("@FibuKonto", OleDb.OleDbType.VarChar).Value = c_left(FibuKonto, 10)
+                    myCMD.Parameters.Add("@UGLFTP_PerIxneLia", OleDb.OleDbType.Boolean).Value = UGLFTP_PerIxneLia
+                    myCMD.Parameters.Add("@UGLFTP_Server", OleDb.OleDbType.VarChar).Value = c_left(UGLFTP_Server, 50)
+                    myCMD.Parameters.Add("@UGLFTP_SSL", OleDb.OleDbType.Boolean).Value = UGLFTP_SSL
+                    myCMD.Parameters.Add("@UGLFTP_Benutzer", OleDb.OleDbType.VarChar).Value = c_left(UGLFTP_Benutzer, 50)
+                    myCMD.Parameters.Add("@UGLFTP_Passwort", OleDb.OleDbType.VarChar).Value = c_left(UGLFTP_Passwort, 50)
+                    myCMD.Parameters.Add("@UGLFTP_PfadSenden", OleDb.OleDbType.VarChar).Value = c_left(UGLFTP_PfadSenden, 50)
+                    myCMD.Parameters.Add("@UGLFTP_PfadEmpfangen", OleDb.OleDbType.VarChar).Value = c_left(UGLFTP_PfadEmpfangen, 50)
+                    myCMD.Parameters.Add("@UGLFTP_PfadDatanorm", OleDb.OleDbType.VarChar).Value = c_left(UGLFTP_PfadDatanorm, 50)
+                    myCMD.Parameters.Add("@URLDatanorm", OleDb.OleDbType.VarChar).Value = c_left(URLDatanorm, 250)
+                    myCMD.Parameters.Add("@URLUGL", OleDb.OleDbType.VarChar).Value = c_left(URLUGL, 250)
+                    myCMD.Parameters.Add("@URLNAME", OleDb.OleDbType.VarChar).Value = c_left(URLNAME, 50)
+                    myCMD.Parameters.Add("@URLKENNWORT", OleDb.OleDbType.VarChar).Value = c_left(URLKENNWORT, 50)
+                    myCMD.Parameters.Add("@URLArtikelInfo", OleDb.OleDbType.VarChar).Value = c_left(URLArtikelInfo, 50)
+                    myCMD.Parameters.Add("@DatanormParentLFNr", OleDb.OleDbType.Integer).Value = DatanormParentLFNr
+                    myCMD.Parameters.Add("@KzBankeinzug", OleDb.OleDbType.Boolean).Value = KzBankeinzug
+                    myCMD.Parameters.Add("@IDS_ADL_Support", OleDb.OleDbType.Boolean).Value = IDS_ADL_Support
+                    myCMD.Parameters.Add("@IDS_WKS_Support", OleDb.OleDbType.Boolean).Value = IDS_WKS_Support
+                    myCMD.Parameters.Add("@IDS_WKE_Support", OleDb.OleDbType.Boolean).Value = IDS_WKE_Support
+                    myCMD.Parameters.Add("@IDS_HLS_Support", OleDb.OleDbType.Boolean).Value = IDS_HLS_Support
+                    myCMD.Parameters.Add("@IDS_AS_Support", OleDb.OleDbType.Boolean).Value = IDS_AS_Support
+                    myCMD.Parameters.Add("@IDS_URL", OleDb.OleDbType.VarChar).Value = c_left(IDS_URL, 255)
+                    myCMD.Parameters.Add("@IDS_HookUrl", OleDb.OleDbType.LongVarChar).Value = IDS_HookUrl
+                    myCMD.Parameters.Add("@IDS_BrowserExtern", OleDb.OleDbType.Boolean).Value = IDS_BrowserExtern
+                    myCMD.Parameters.Add("@IDS_BrowserPfad", OleDb.OleDbType.LongVarChar).Value = IDS_BrowserPfad
+                    myCMD.Parameters.Add("@IDS_AuftragNrStattBestellNr", OleDb.OleDbType.Boolean).Value = IDS_AuftragNrStattBestellNr
+                    myCMD.Parameters.Add("@IDS_EigeneAnmeldung", OleDb.OleDbType.Boolean).Value = IDS_EigeneAnmeldung
+                    myCMD.Parameters.Add("@IDS_Version", OleDb.OleDbType.VarChar).Value = c_left(IDS_Version, 10)
+                    myCMD.Parameters.Add("@OCI_Support", OleDb.OleDbType.Boolean).Value = OCI_Support
+                    myCMD.Parameters.Add("@OCI_CompanyID", OleDb.OleDbType.VarChar).Value = c_left(OCI_CompanyID, 20)
+                    myCMD.Parameters.Add("@OCI_OrganizationID", OleDb.OleDbType.VarChar).Value = c_left(OCI_OrganizationID, 20)
+                    myCMD.Parameters.Add("@OCI_PostUrl", OleDb.OleDbType.LongVarChar).Value = OCI_PostUrl
+                    myCMD.Parameters.Add("@OCI_HookUrl", OleDb.OleDbType.LongVarChar).Value = OCI_HookUrl
+                    myCMD.Parameters.Add("@IBAN", OleDb.OleDbType.VarChar).Value = c_left(IBAN, 34)
+                    myCMD.Parameters.Add("@BIC", OleDb.OleDbType.VarChar).Value = c_left(BIC, 11)
+                    myCMD.Parameters.Add("@UGLImpAnsi", OleDb.OleDbType.Boolean).Value = UGLImpAnsi
+                    myCMD.Parameters.Add("@ZUGFeRDFTP_Pfad", OleDb.OleDbType.VarChar).Value = c_left(ZUGFeRDFTP_Pfad, 100)
+                    myCMD.Parameters.Add("@UGLLangtextAusStamm", OleDb.OleDbType.Boolean).Value = UGLLangtextAusStamm
+                    myCMD.Parameters.Add("@UGLJumboAls1Pos", OleDb.OleDbType.Boolean).Value = UGLJumboAls1Pos
+                    myCMD.Parameters.Add("@UGLVer", OleDb.OleDbType.VarChar).Value = c_left(UGLVer, 10)
+                    myCMD.Parameters.Add("@ErloesGrp", OleDb.OleDbType.Integer).Value = ErloesGrp
+                    myCMD.Parameters.Add("@OMD_Support", OleDb.OleDbType.Boolean).Value = OMD_Support
+                    myCMD.Parameters.Add("@OMD_UrlToken", OleDb.OleDbType.LongVarChar).Value = OMD_UrlToken
+                    myCMD.Parameters.Add("@OMD_Url", OleDb.OleDbType.LongVarChar).Value = OMD_Url
+                    myCMD.Parameters.Add("@OMD_LFGrp", OleDb.OleDbType.VarChar).Value = c_left(OMD_LFGrp, 50)
 
                     myCMD.Parameters.Add("@OMD_Client_ID", OleDb.OleDbType.VarChar).Value = c_left(OMD_Client_ID, 100)
                     myCMD.Parameters.Add("@OMD_Client_Secret", OleDb.OleDbType.VarChar).Value = c_left(OMD_Client_Secret, 100)
@@ -802,7 +890,13 @@ Public MustInherit Class Tab_LF_Base
             Using cnMySQL = dbAdressen.getConnMySQL
                 If IsNothing(cnMySQL) Then Exit Function
                 Dim sSql As String = "UPDATE " & TableName &
-                " SET  `Grp`=@Grp, `Kennzeichen`=@Kennzeichen, `SupplierId`=@SupplierId, `SupplierText`=@SupplierText, `OMD_Client_ID`=@OMD_Client_ID, `OMD_Client_Secret`=@OMD_Client_Secret, `OMD_Passwort`=@OMD_Passwort, `OMD_Benutzer`=@OMD_Benutzer, `OMD_Token`=@OMD_Token, `OMD_Grant_type`=@OMD_Grant_type, `OMD_scope`=@OMD_scope " &
+                " SET  `Grp`=@Grp, `Kennzeichen`=@Kennzeichen, `SupplierId`=@SupplierId, `SupplierText`=@SupplierText, `StdKostenart`=@StdKostenart, `Matchcode`=@Matchcode, `Ansprechpartner`=@Ansprechpartner, `Name1`=@Name1, `Name2`=@Name2, `Name3`=@Name3, `P-PLZ`=@PPLZ, " &
+                "`P-Ort`=@POrt, `Straße`=@Strasse, `S-PLZ`=@SPLZ, `S-Ort`=@SOrt, `Bemerkungen`=@Bemerkungen, `Info1`=@Info1, `Info2`=@Info2, `Info3`=@Info3, `BLZ`=@BLZ, `Konto`=@Konto, `Skontosatz1`=@Skontosatz1, `Skontosatz2`=@Skontosatz2, `Skontotage1`=@Skontotage1, " &
+                "`Skontotage2`=@Skontotage2, `ZahlZiel`=@ZahlZiel, `KundenNr`=@KundenNr, `KzNotUmsatz`=@KzNotUmsatz, `Tel1`=@Tel1, `Tel2`=@Tel2, `Tel3`=@Tel3, `Tel4`=@Tel4, `Fax`=@Fax, `www`=@www, `Anrede`=@Anrede, `Postfach`=@Postfach, `SteuerNr`=@SteuerNr, `DatFreistellungVon`=@DatFreistellungVon, `DatFreistellungBis`=@DatFreistellungBis, `SicherheitsNr`=@SicherheitsNr, `Briefanrede`=@Briefanrede, `Fibu-Konto`=@FibuKonto, " &
+                "`UGLFTP_PerIxneLia`=@UGLFTP_PerIxneLia, `UGLFTP_Server`=@UGLFTP_Server, `UGLFTP_SSL`=@UGLFTP_SSL, `UGLFTP_Benutzer`=@UGLFTP_Benutzer, `UGLFTP_Passwort`=@UGLFTP_Passwort, `UGLFTP_PfadSenden`=@UGLFTP_PfadSenden, `UGLFTP_PfadEmpfangen`=@UGLFTP_PfadEmpfangen, `UGLFTP_PfadDatanorm`=@UGLFTP_PfadDatanorm, `URLDatanorm`=@URLDatanorm, " &
+                "`URLUGL`=@URLUGL, `URLNAME`=@URLNAME, `URLKENNWORT`=@URLKENNWORT, `URLArtikelInfo`=@URLArtikelInfo, `DatanormParentLFNr`=@DatanormParentLFNr, `KzBankeinzug`=@KzBankeinzug, `IDS_ADL_Support`=@IDS_ADL_Support, `IDS_WKS_Support`=@IDS_WKS_Support, `IDS_WKE_Support`=@IDS_WKE_Support, `IDS_HLS_Support`=@IDS_HLS_Support, `IDS_AS_Support`=@IDS_AS_Support, `IDS_URL`=@IDS_URL, `IDS_HookUrl`=@IDS_HookUrl, `IDS_BrowserExtern`=@IDS_BrowserExtern, `IDS_BrowserPfad`=@IDS_BrowserPfad, `IDS_AuftragNrStattBestellNr`=@IDS_AuftragNrStattBestellNr, " &
+                "`IDS_EigeneAnmeldung`=@IDS_EigeneAnmeldung, `IDS_Version`=@IDS_Version, `OCI_Support`=@OCI_Support, `OCI_CompanyID`=@OCI_CompanyID, `OCI_OrganizationID`=@OCI_OrganizationID, `OCI_PostUrl`=@OCI_PostUrl, `OCI_HookUrl`=@OCI_HookUrl, `IBAN`=@IBAN, `BIC`=@BIC, `UGLImpAnsi`=@UGLImpAnsi, `ZUGFeRDFTP_Pfad`=@ZUGFeRDFTP_Pfad, `UGLLangtextAusStamm`=@UGLLangtextAusStamm, `UGLJumboAls1Pos`=@UGLJumboAls1Pos, `UGLVer`=@UGLVer, `ErloesGrp`=@ErloesGrp, `OMD_Support`=@OMD_Support, `OMD_UrlToken`=@OMD_UrlToken, `OMD_Url`=@OMD_Url, `OMD_LFGrp`=@OMD_LFGrp, " &
+                "`OMD_Client_ID`=@OMD_Client_ID, `OMD_Client_Secret`=@OMD_Client_Secret, `OMD_Passwort`=@OMD_Passwort, `OMD_Benutzer`=@OMD_Benutzer, `OMD_Token`=@OMD_Token, `OMD_Grant_type`=@OMD_Grant_type, `OMD_scope`=@OMD_scope " &
                 " WHERE Nr = " & Nr
                 Using myCMD = New MySqlCommand(sSql, cnMySQL)
 
@@ -810,6 +904,88 @@ Public MustInherit Class Tab_LF_Base
                     myCMD.Parameters.AddWithValue("@Kennzeichen", c_left(Kennzeichen, 4))
                     myCMD.Parameters.AddWithValue("@SupplierId", SupplierId)
                     myCMD.Parameters.AddWithValue("@SupplierText", c_left(SupplierText, 250))
+                    myCMD.Parameters.AddWithValue("@StdKostenart", StdKostenart)
+                    myCMD.Parameters.AddWithValue("@Matchcode", c_left(Matchcode, 30))
+                    myCMD.Parameters.AddWithValue("@Ansprechpartner", c_left(Ansprechpartner, 40))
+                    myCMD.Parameters.AddWithValue("@Name1", c_left(Name1, 40))
+                    myCMD.Parameters.AddWithValue("@Name2", c_left(Name2, 40))
+                    myCMD.Parameters.AddWithValue("@Name3", c_left(Name3, 40))
+                    myCMD.Parameters.AddWithValue("@PPLZ", c_left(PPLZ, 10))
+                    myCMD.Parameters.AddWithValue("@POrt", c_left(POrt, 40))
+                    myCMD.Parameters.AddWithValue("@Strasse", c_left(Strasse, 40))
+                    myCMD.Parameters.AddWithValue("@SPLZ", c_left(SPLZ, 10))
+                    myCMD.Parameters.AddWithValue("@SOrt", c_left(SOrt, 40))
+                    myCMD.Parameters.AddWithValue("@Bemerkungen", Bemerkungen)
+                    myCMD.Parameters.AddWithValue("@Info1", c_left(Info1, 40))
+                    myCMD.Parameters.AddWithValue("@Info2", c_left(Info2, 40))
+                    myCMD.Parameters.AddWithValue("@Info3", c_left(Info3, 40))
+                    myCMD.Parameters.AddWithValue("@BLZ", c_left(BLZ, 8))
+                    myCMD.Parameters.AddWithValue("@Konto", c_left(Konto, 15))
+                    myCMD.Parameters.AddWithValue("@Skontosatz1", Skontosatz1)
+                    myCMD.Parameters.AddWithValue("@Skontosatz2", Skontosatz2)
+                    myCMD.Parameters.AddWithValue("@Skontotage1", Skontotage1)
+                    myCMD.Parameters.AddWithValue("@Skontotage2", Skontotage2)
+                    myCMD.Parameters.AddWithValue("@ZahlZiel", ZahlZiel)
+                    myCMD.Parameters.AddWithValue("@KundenNr", c_left(KundenNr, 30))
+                    myCMD.Parameters.AddWithValue("@KzNotUmsatz", KzNotUmsatz)
+                    myCMD.Parameters.AddWithValue("@Tel1", c_left(Tel1, 50))
+                    myCMD.Parameters.AddWithValue("@Tel2", c_left(Tel2, 50))
+                    myCMD.Parameters.AddWithValue("@Tel3", c_left(Tel3, 50))
+                    myCMD.Parameters.AddWithValue("@Tel4", c_left(Tel4, 50))
+                    myCMD.Parameters.AddWithValue("@Fax", c_left(Fax, 50))
+                    myCMD.Parameters.AddWithValue("@www", www)
+                    myCMD.Parameters.AddWithValue("@Anrede", c_left(Anrede, 40))
+                    myCMD.Parameters.AddWithValue("@Postfach", c_left(Postfach, 40))
+                    myCMD.Parameters.AddWithValue("@SteuerNr", c_left(SteuerNr, 20))
+                    CmdPars_AddDate(myCMD, "DatFreistellungVon", DatFreistellungVon)
+                    CmdPars_AddDate(myCMD, "DatFreistellungBis", DatFreistellungBis)
+                    myCMD.Parameters.AddWithValue("@SicherheitsNr", c_left(SicherheitsNr, 20))
+                    myCMD.Parameters.AddWithValue("@Briefanrede", c_left(Briefanrede, 80))
+                    myCMD.Parameters.AddWithValue("@FibuKonto", c_left(FibuKonto, 10))
+                    myCMD.Parameters.AddWithValue("@UGLFTP_PerIxneLia", UGLFTP_PerIxneLia)
+                    myCMD.Parameters.AddWithValue("@UGLFTP_Server", c_left(UGLFTP_Server, 50))
+                    myCMD.Parameters.AddWithValue("@UGLFTP_SSL", UGLFTP_SSL)
+                    myCMD.Parameters.AddWithValue("@UGLFTP_Benutzer", c_left(UGLFTP_Benutzer, 50))
+                    myCMD.Parameters.AddWithValue("@UGLFTP_Passwort", c_left(UGLFTP_Passwort, 50))
+                    myCMD.Parameters.AddWithValue("@UGLFTP_PfadSenden", c_left(UGLFTP_PfadSenden, 50))
+                    myCMD.Parameters.AddWithValue("@UGLFTP_PfadEmpfangen", c_left(UGLFTP_PfadEmpfangen, 50))
+                    myCMD.Parameters.AddWithValue("@UGLFTP_PfadDatanorm", c_left(UGLFTP_PfadDatanorm, 50))
+                    myCMD.Parameters.AddWithValue("@URLDatanorm", c_left(URLDatanorm, 250))
+                    myCMD.Parameters.AddWithValue("@URLUGL", c_left(URLUGL, 250))
+                    myCMD.Parameters.AddWithValue("@URLNAME", c_left(URLNAME, 50))
+                    myCMD.Parameters.AddWithValue("@URLKENNWORT", c_left(URLKENNWORT, 50))
+                    myCMD.Parameters.AddWithValue("@URLArtikelInfo", c_left(URLArtikelInfo, 50))
+                    myCMD.Parameters.AddWithValue("@DatanormParentLFNr", DatanormParentLFNr)
+                    myCMD.Parameters.AddWithValue("@KzBankeinzug", KzBankeinzug)
+                    myCMD.Parameters.AddWithValue("@IDS_ADL_Support", IDS_ADL_Support)
+                    myCMD.Parameters.AddWithValue("@IDS_WKS_Support", IDS_WKS_Support)
+                    myCMD.Parameters.AddWithValue("@IDS_WKE_Support", IDS_WKE_Support)
+                    myCMD.Parameters.AddWithValue("@IDS_HLS_Support", IDS_HLS_Support)
+                    myCMD.Parameters.AddWithValue("@IDS_AS_Support", IDS_AS_Support)
+                    myCMD.Parameters.AddWithValue("@IDS_URL", c_left(IDS_URL, 255))
+                    myCMD.Parameters.AddWithValue("@IDS_HookUrl", IDS_HookUrl)
+                    myCMD.Parameters.AddWithValue("@IDS_BrowserExtern", IDS_BrowserExtern)
+                    myCMD.Parameters.AddWithValue("@IDS_BrowserPfad", IDS_BrowserPfad)
+                    myCMD.Parameters.AddWithValue("@IDS_AuftragNrStattBestellNr", IDS_AuftragNrStattBestellNr)
+                    myCMD.Parameters.AddWithValue("@IDS_EigeneAnmeldung", IDS_EigeneAnmeldung)
+                    myCMD.Parameters.AddWithValue("@IDS_Version", c_left(IDS_Version, 10))
+                    myCMD.Parameters.AddWithValue("@OCI_Support", OCI_Support)
+                    myCMD.Parameters.AddWithValue("@OCI_CompanyID", c_left(OCI_CompanyID, 20))
+                    myCMD.Parameters.AddWithValue("@OCI_OrganizationID", c_left(OCI_OrganizationID, 20))
+                    myCMD.Parameters.AddWithValue("@OCI_PostUrl", OCI_PostUrl)
+                    myCMD.Parameters.AddWithValue("@OCI_HookUrl", OCI_HookUrl)
+                    myCMD.Parameters.AddWithValue("@IBAN", c_left(IBAN, 34))
+                    myCMD.Parameters.AddWithValue("@BIC", c_left(BIC, 11))
+                    myCMD.Parameters.AddWithValue("@UGLImpAnsi", UGLImpAnsi)
+                    myCMD.Parameters.AddWithValue("@ZUGFeRDFTP_Pfad", c_left(ZUGFeRDFTP_Pfad, 100))
+                    myCMD.Parameters.AddWithValue("@UGLLangtextAusStamm", UGLLangtextAusStamm)
+                    myCMD.Parameters.AddWithValue("@UGLJumboAls1Pos", UGLJumboAls1Pos)
+                    myCMD.Parameters.AddWithValue("@UGLVer", c_left(UGLVer, 10))
+                    myCMD.Parameters.AddWithValue("@ErloesGrp", ErloesGrp)
+                    myCMD.Parameters.AddWithValue("@OMD_Support", OMD_Support)
+                    myCMD.Parameters.AddWithValue("@OMD_UrlToken", OMD_UrlToken)
+                    myCMD.Parameters.AddWithValue("@OMD_Url", OMD_Url)
+                    myCMD.Parameters.AddWithValue("@OMD_LFGrp", c_left(OMD_LFGrp, 50))
 
                     myCMD.Parameters.AddWithValue("@OMD_Client_ID", c_left(OMD_Client_ID, 100))
                     myCMD.Parameters.AddWithValue("@OMD_Client_Secret", c_left(OMD_Client_Secret, 100))
@@ -846,7 +1022,7 @@ Public MustInherit Class Tab_LF_Base
 
         Try
 
-            If dbSet.IsMySQL Then rc = DeleteByFilterMySQL(sFilter) Else rc = DeleteByFilterAccess(sFilter)
+            If dbAdressen.IsMySQL Then rc = DeleteByFilterMySQL(sFilter) Else rc = DeleteByFilterAccess(sFilter)
 
         Catch ex As Exception
             msgError(ex, "")
@@ -863,7 +1039,7 @@ Public MustInherit Class Tab_LF_Base
 
         Try
 
-            Using cnACCESS = dbSet.getConnOleDB
+            Using cnACCESS = dbAdressen.getConnOleDB
                 If IsNothing(cnACCESS) Then Exit Function
                 Dim sSql As String = "Delete from " & TableName & " where " & sFilter
                 Using cmd = New OleDb.OleDbCommand(sSql, cnACCESS)
@@ -893,7 +1069,7 @@ Public MustInherit Class Tab_LF_Base
 
         Try
 
-            Using cnMySQL = dbSet.getConnMySQL
+            Using cnMySQL = dbAdressen.getConnMySQL
                 If IsNothing(cnMySQL) Then Exit Function
                 Dim sSql As String = "Delete  from " & TableName & " where " & sFilter
                 Using cmd = New MySqlCommand(sSql, cnMySQL)
