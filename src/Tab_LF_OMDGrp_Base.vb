@@ -487,7 +487,7 @@ Public MustInherit Class Tab_LF_OMDGrp_Base
                     cmd.Parameters.Add("@OMD_TokenUserAddKundenNr", OleDbType.Boolean).Value = OMD_TokenUserAddKundenNr
                     ' Must stay the last parameter because it binds to the final ? in the WHERE
                     ' clause.
-                    cmd.Parameters.Add("@LFGrp", OleDbType.VarChar).Value = LFGrp
+                    cmd.Parameters.Add("@LFGrp", OleDbType.VarChar).Value = c_left(LFGrp, 50)
 
                     Try
 
@@ -550,8 +550,8 @@ Public MustInherit Class Tab_LF_OMDGrp_Base
                     cmd.Parameters.AddWithValue("@OMD_DokDownload2", OMD_DokDownload2)
                     cmd.Parameters.AddWithValue("@LfText", c_left(LfText, 50))
                     cmd.Parameters.AddWithValue("@OMD_TokenUserAddKundenNr", OMD_TokenUserAddKundenNr)
-                    ' The key is passed without c_left, unlike the insert.
-                    cmd.Parameters.AddWithValue("@LFGrp", LFGrp)
+                    ' The key is cut with c_left, as in the insert.
+                    cmd.Parameters.AddWithValue("@LFGrp", c_left(LFGrp, 50))
 
                     Try
 
@@ -586,8 +586,8 @@ Public MustInherit Class Tab_LF_OMDGrp_Base
         Dim Retval As Boolean = False
 
         Try
-            ' The backend and connection here come from dbSet.
-            If dbSet.IsMySQL Then
+            ' The backend and connection here come from dbAdressen.
+            If dbAdressen.IsMySQL Then
                 Retval = DeleteByFilterMySQL(sFilter)
             Else
                 Retval = DeleteByFilterAccess(sFilter)
@@ -607,7 +607,7 @@ Public MustInherit Class Tab_LF_OMDGrp_Base
 
         Try
 
-            Dim conn As OleDbConnection = dbSet.getConnOleDB
+            Dim conn As OleDbConnection = dbAdressen.getConnOleDB
 
             If IsNothing(conn) Then
                 Exit Try
@@ -655,7 +655,7 @@ Public MustInherit Class Tab_LF_OMDGrp_Base
 
         Try
 
-            Dim conn As MySqlConnection = dbSet.getConnMySQL
+            Dim conn As MySqlConnection = dbAdressen.getConnMySQL
 
             If IsNothing(conn) Then
                 Exit Try
