@@ -36,6 +36,7 @@ Public MustInherit Class Tab_LogList_Base
             Else
                 Rc = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = Rc
         Catch ex As Exception
             modSonst.msgError(ex)
         End Try
