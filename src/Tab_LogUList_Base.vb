@@ -55,7 +55,8 @@ Public MustInherit Class Tab_LogUList_Base
             ' here.
             If c_len(sFilter) Then sSQL = sSQL & " WHERE " & sFilter
             If Len(sOrderBy) Then sSQL = sSQL & " ORDER BY " & sOrderBy
-            Fill_MySQL_U(sSQL)
+            fn_return = Fill_MySQL_U(sSQL)
+            OK = fn_return
 
         Catch ex As Exception
             msgError(ex, "")
@@ -108,7 +109,8 @@ Public MustInherit Class Tab_LogUList_Base
             ' The same filter strings reach either backend, so here they must be valid Access SQL.
             If c_len(sFilter) Then sSQL = sSQL & " WHERE " & sFilter
             If Len(sOrderBy) Then sSQL = sSQL & " ORDER BY " & sOrderBy
-            Fill_Access_U(sSQL)
+            fn_return = Fill_Access_U(sSQL)
+            OK = fn_return
 
         Catch ex As Exception
             msgError(ex, "")
