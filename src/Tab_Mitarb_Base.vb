@@ -552,7 +552,7 @@ Public MustInherit Class Tab_Mitarb_Base
         Dim T As String = "Function Tab_Mitarb.DeleteByFilter "
         Dim rc As Boolean = False
         Try
-            If dbSet.IsMySQL Then
+            If dbAdressen.IsMySQL Then
                 rc = DeleteByFilterMySQL(sFilter)
             Else
                 rc = DeleteByFilterAccess(sFilter)
@@ -567,7 +567,7 @@ Public MustInherit Class Tab_Mitarb_Base
         Dim T As String = "Function Tab_Mitarb.DeleteByFilterMySQL "
         Dim rc As Boolean = False
         Try
-            Dim cOleDBConnection As OleDbConnection = dbSet.getConnOleDB()
+            Dim cOleDBConnection As OleDbConnection = dbAdressen.getConnOleDB()
             If Not IsNothing(cOleDBConnection) Then
                 Using cOleDBConnection
                     Dim strsql As String
@@ -599,7 +599,7 @@ Public MustInherit Class Tab_Mitarb_Base
         Dim T As String = "Function Tab_Mitarb.DeleteByFilterAccess "
         Dim rc As Boolean = False
         Try
-            Dim cMySQLConnection As MySqlConnection = dbSet.getConnMySQL()
+            Dim cMySQLConnection As MySqlConnection = dbAdressen.getConnMySQL()
             If Not IsNothing(cMySQLConnection) Then
                 Using cMySQLConnection
                     Dim strsql As String
