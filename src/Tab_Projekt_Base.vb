@@ -623,7 +623,7 @@ Public MustInherit Class Tab_Projekt_Base
     Dim MyFunc As String = "Function Tab_Projekt.DeleteByFilter "
     Dim bRC As Boolean = False
     Try
-      If dbSet.IsMySQL Then
+      If dbProjekt.IsMySQL Then
         bRC = DeleteByFilterMySQL(sFilter)
       Else
         bRC = DeleteByFilterAccess(sFilter)
@@ -638,7 +638,7 @@ Public MustInherit Class Tab_Projekt_Base
     Dim MyFunc As String = "Function Tab_Projekt.DeleteByFilterMySQL "
     Dim bRC As Boolean = False
     Try
-      Dim MyConn As OleDbConnection = dbSet.getConnOleDB()
+      Dim MyConn As OleDbConnection = dbProjekt.getConnOleDB()
       If Not IsNothing(MyConn) Then
         Using MyConn
           ' The statement text comes from SQL_GetDelStr. Whatever it builds from sFilter decides
@@ -669,7 +669,7 @@ Public MustInherit Class Tab_Projekt_Base
     Dim MyFunc As String = "Function Tab_Projekt.DeleteByFilterAccess "
     Dim bRC As Boolean = False
     Try
-      Dim MyConn As MySqlConnection = dbSet.getConnMySQL()
+      Dim MyConn As MySqlConnection = dbProjekt.getConnMySQL()
       If Not IsNothing(MyConn) Then
         Using MyConn
           ' The statement text comes from SQL_GetDelStr. Whatever it builds from sFilter decides
