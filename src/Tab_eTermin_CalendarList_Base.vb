@@ -32,6 +32,7 @@ Public MustInherit Class Tab_eTermin_CalendarList_Base
 			Else
 				rc = Fill_Access(sFilter, sOrderBy)
 			End If
+			OK = rc
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -55,7 +56,7 @@ Public MustInherit Class Tab_eTermin_CalendarList_Base
 			If Len(sOrderBy) Then
 				sSQL = sSQL & " ORDER BY " & sOrderBy
 			End If
-			Fill_MySQL_U(sSQL)
+			rc = Fill_MySQL_U(sSQL)
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -104,7 +105,7 @@ Public MustInherit Class Tab_eTermin_CalendarList_Base
 			If Len(sOrderBy) Then
 				sSQL = sSQL & " ORDER BY " & sOrderBy
 			End If
-			Fill_Access_U(sSQL)
+			rc = Fill_Access_U(sSQL)
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
