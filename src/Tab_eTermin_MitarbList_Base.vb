@@ -56,7 +56,8 @@ Public MustInherit Class Tab_eTermin_MitarbList_Base
             ' this backend's quoting; empty values mean all rows, unordered.
             If c_len(sFilter) Then sSQL &= " WHERE " & sFilter
             If Len(sOrderBy) Then sSQL &= " ORDER BY " & sOrderBy
-            Call Fill_MySQL_U(sSQL)
+            bReturn = Fill_MySQL_U(sSQL)
+            Me.OK = bReturn
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -108,7 +109,8 @@ Public MustInherit Class Tab_eTermin_MitarbList_Base
                                  " FROM eTermin_Mitarb "
             If c_len(sFilter) Then sSQL &= " WHERE " & sFilter
             If Len(sOrderBy) Then sSQL &= " ORDER BY " & sOrderBy
-            Call Fill_Access_U(sSQL)
+            bReturn = Fill_Access_U(sSQL)
+            Me.OK = bReturn
         Catch ex As Exception
             msgError(ex, "")
         End Try
