@@ -41,7 +41,7 @@ Public Class Tab_Stdrdwerte
         Return b
     End Function
     ''' <summary>
-    ''' Returns True once Insert or Update has run without an exception reaching this method.
+    ''' Returns the result of Insert or Update, so False when either reports a failure.
     ''' </summary>
     Public Shared Function setWert(sFeld As String, sWert As String) As Boolean
         Dim b As Boolean = False
@@ -54,11 +54,10 @@ Public Class Tab_Stdrdwerte
             ' adding a new row and changing the existing one. On update the stored typ is kept; on
             ' insert typ stays "".
             If db.NoMatch Then
-                db.Insert()
+                b = db.Insert()
             Else
-                db.Update()
+                b = db.Update()
             End If
-            b = True
         Catch ex As Exception
         End Try
         Return b
@@ -122,7 +121,8 @@ Public MustInherit Class Tab_StdrdwerteList_Base
             If Len(sOrderBy) Then
                 SQL += " ORDER BY " + sOrderBy
             End If
-            Fill_MySQL_U(SQL)
+            b = Fill_MySQL_U(SQL)
+            Me.OK = b
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -173,7 +173,8 @@ Public MustInherit Class Tab_StdrdwerteList_Base
             If Len(sOrderBy) Then
                 SQL += " ORDER BY " + sOrderBy
             End If
-            Fill_Access_U(SQL)
+            b = Fill_Access_U(SQL)
+            Me.OK = b
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -550,7 +551,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
         Dim T As String = "Function Tab_Stdrdwerte.DeleteByFilter "
         Dim b As Boolean = False
         Try
-            If dbSet.IsMySQL Then
+            If dbDaten.IsMySQL Then
                 b = DeleteByFilterMySQL(sFilter)
             Else
                 b = DeleteByFilterAccess(sFilter)
@@ -565,7 +566,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
         Dim T As String = "Function Tab_Stdrdwerte.DeleteByFilterMySQL "
         Dim b As Boolean = False
         Try
-            Using conn As System.Data.OleDb.OleDbConnection = dbSet.getConnOleDB()
+            Using conn As System.Data.OleDb.OleDbConnection = dbDaten.getConnOleDB()
                 If Not IsNothing(conn) Then
                     Dim SQL As String
                     ' sFilter is inserted as raw SQL and is required. An empty filter leaves
@@ -596,7 +597,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
         Dim T As String = "Function Tab_Stdrdwerte.DeleteByFilterAccess "
         Dim b As Boolean = False
         Try
-            Using conn As MySql.Data.MySqlClient.MySqlConnection = dbSet.getConnMySQL()
+            Using conn As MySql.Data.MySqlClient.MySqlConnection = dbDaten.getConnMySQL()
                 If Not IsNothing(conn) Then
                     Dim SQL As String
                     SQL = "Delete  from " + TableName + " where " + sFilter
