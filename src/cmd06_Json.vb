@@ -40,6 +40,7 @@ Public Class Cmd06_Json
             ProBar1_set("Json_FileFormat ...", 0, 0)
             Dim sJsonText As String = File_ReadAllText(sFileInput)
             Dim XMLText As String = Json_Format(sJsonText)
+            If Me.Res.par0 = "Error" Then Return bRet
             File_WriteAllText(sFileOutput, XMLText, False)
             bRet = True
             Me.Res.par0 = "OK"

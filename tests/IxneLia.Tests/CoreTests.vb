@@ -26,6 +26,11 @@ Public Class CoreTests
         IO.File.WriteAllText(d & "in.json", "{""b"":[1,2]}")
         Assert.True(j.Json_FileFormat(d & "in.json", d & "out.json"))
         Assert.Contains("""b"": [", IO.File.ReadAllText(d & "out.json"))
+        ' An array: the job reports the error and writes nothing.
+        IO.File.WriteAllText(d & "bad.json", "[1,2]")
+        Assert.False(j.Json_FileFormat(d & "bad.json", d & "bad.out.json"))
+        Assert.Equal("Error", j.Res.par0)
+        Assert.False(IO.File.Exists(d & "bad.out.json"))
     End Sub
 
     <Fact>
