@@ -17,64 +17,64 @@ Public Class Cmd09_BMP
 
             ' GDI+ takes the path as it is; MONO_IOMAP maps the separators of managed file calls only.
             sFileName = sFileName.Replace("\"c, IO.Path.DirectorySeparatorChar) : sFilenameNew = sFilenameNew.Replace("\"c, IO.Path.DirectorySeparatorChar)
-            Dim imgB As Bitmap = New Bitmap(sFileName)
-            Dim iPixX As Integer = 0
-            Dim resize As Single = 0
-            Dim iMaxPixOriginal As Integer
-            Dim sExtOriginal As String = File_GetExt(sFileName)
-            Dim sExtNew As String = File_GetExt(sFilenameNew)
-            Dim mImageFormat As Imaging.ImageFormat = Imaging.ImageFormat.Jpeg
+            Using imgB As Bitmap = New Bitmap(sFileName)
+                Dim iPixX As Integer = 0
+                Dim resize As Single = 0
+                Dim iMaxPixOriginal As Integer
+                Dim sExtOriginal As String = File_GetExt(sFileName)
+                Dim sExtNew As String = File_GetExt(sFilenameNew)
+                Dim mImageFormat As Imaging.ImageFormat = Imaging.ImageFormat.Jpeg
 
-            ' The first matching case wins. An unknown extension keeps the JPEG default.
-            Select Case True
-                Case sExtNew.Equals("bmp", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Bmp
-                Case sExtNew.Equals("jpg", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Jpeg
-                Case sExtNew.Equals("jpeg", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Jpeg
-                Case sExtNew.Equals("png", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Png
-                Case sExtNew.Equals("gif", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Gif
-                Case sExtNew.Equals("ico", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Icon
-            End Select
+                ' The first matching case wins. An unknown extension keeps the JPEG default.
+                Select Case True
+                    Case sExtNew.Equals("bmp", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Bmp
+                    Case sExtNew.Equals("jpg", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Jpeg
+                    Case sExtNew.Equals("jpeg", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Jpeg
+                    Case sExtNew.Equals("png", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Png
+                    Case sExtNew.Equals("gif", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Gif
+                    Case sExtNew.Equals("ico", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Icon
+                End Select
 
 
-            'Bestimme die größere Kante
-            If imgB.Width > imgB.Height Then
-                iMaxPixOriginal = imgB.Width
-            Else
-                iMaxPixOriginal = imgB.Height
-            End If
-            ' If the target is equal to or larger than the longer edge, the pixel size stays
-            ' unchanged.
-            If iMaxXYPixNew < iMaxPixOriginal Then
-
-                'Resize Bild
-                resize = CSng(iMaxXYPixNew / iMaxPixOriginal)
-                Dim SizeNOK = New Size(c_int(imgB.Width * resize), c_int(imgB.Height * resize))
-
-                Dim newBitmap = New Bitmap(imgB, SizeNOK)
-                newBitmap.Save(sFilenameNew, mImageFormat)
-                newBitmap.Dispose()
-            Else
-
-                ' Option Compare Text makes both comparisons case-insensitive. When the extension
-                ' is unchanged, the file is copied byte for byte instead of being re-encoded. The
-                ' copy is skipped when source and target are the same path.
-                If sExtOriginal = sExtNew Then
-                    If sFileName <> sFilenameNew Then
-                        File_Copy(sFileName, sFilenameNew)
-                    End If
+                'Bestimme die größere Kante
+                If imgB.Width > imgB.Height Then
+                    iMaxPixOriginal = imgB.Width
                 Else
-                    imgB.Save(sFilenameNew, mImageFormat)
+                    iMaxPixOriginal = imgB.Height
                 End If
+                ' If the target is equal to or larger than the longer edge, the pixel size stays
+                ' unchanged.
+                If iMaxXYPixNew < iMaxPixOriginal Then
 
-            End If
-            ' A Bitmap created from a file keeps that file locked until it is disposed.
-            imgB.Dispose()
+                    'Resize Bild
+                    resize = CSng(iMaxXYPixNew / iMaxPixOriginal)
+                    Dim SizeNOK = New Size(c_int(imgB.Width * resize), c_int(imgB.Height * resize))
+
+                    Using newBitmap = New Bitmap(imgB, SizeNOK)
+                        newBitmap.Save(sFilenameNew, mImageFormat)
+                    End Using
+                Else
+
+                    ' Option Compare Text makes both comparisons case-insensitive. When the extension
+                    ' is unchanged, the file is copied byte for byte instead of being re-encoded. The
+                    ' copy is skipped when source and target are the same path.
+                    If sExtOriginal = sExtNew Then
+                        If sFileName <> sFilenameNew Then
+                            File_Copy(sFileName, sFilenameNew)
+                        End If
+                    Else
+                        imgB.Save(sFilenameNew, mImageFormat)
+                    End If
+
+                End If
+                ' A Bitmap created from a file keeps that file locked until it is disposed.
+            End Using
 
             ' "OK" is set only when the output file exists. Otherwise par0 keeps its default.
             If File_isExist(sFilenameNew) Then
@@ -99,27 +99,28 @@ Public Class Cmd09_BMP
         Try
 
 
-            Dim img As Bitmap = New Bitmap(sFileName)
-            img.RotateFlip(RotateFlipType.Rotate90FlipNone)
+            Using img As Bitmap = New Bitmap(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(sFileName)))
+                img.RotateFlip(RotateFlipType.Rotate90FlipNone)
 
-            Dim sExt As String = File_GetExt(sFilenameNew)
-            Dim mImageFormat As Imaging.ImageFormat = Imaging.ImageFormat.Jpeg
+                Dim sExt As String = File_GetExt(sFilenameNew)
+                Dim mImageFormat As Imaging.ImageFormat = Imaging.ImageFormat.Jpeg
 
-            Select Case True
-                Case sExt.Equals("bmp", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Bmp
-                Case sExt.Equals("jpg", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Jpeg
-                Case sExt.Equals("jpeg", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Jpeg
-                Case sExt.Equals("png", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Png
-                Case sExt.Equals("gif", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Gif
-                Case sExt.Equals("ico", StringComparison.CurrentCultureIgnoreCase)
-                    mImageFormat = Imaging.ImageFormat.Icon
-            End Select
-            img.Save(sFilenameNew, mImageFormat)
+                Select Case True
+                    Case sExt.Equals("bmp", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Bmp
+                    Case sExt.Equals("jpg", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Jpeg
+                    Case sExt.Equals("jpeg", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Jpeg
+                    Case sExt.Equals("png", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Png
+                    Case sExt.Equals("gif", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Gif
+                    Case sExt.Equals("ico", StringComparison.CurrentCultureIgnoreCase)
+                        mImageFormat = Imaging.ImageFormat.Icon
+                End Select
+                img.Save(sFilenameNew, mImageFormat)
+            End Using
 
             If File_isExist(sFilenameNew) Then
                 ret.par0 = "OK"
