@@ -912,8 +912,8 @@ Public Class Query_Kalendertermine_eTermin_sync
     End Function
 
     ''' <summary>
-    ''' This path takes both the backend check and the connection from dbSet, while every other
-    ''' method uses dbAdressen. Only rows in TableNameKal are deleted; sync rows are not touched
+    ''' Like every other method, this path takes the backend check and the connection from
+    ''' dbAdressen. Only rows in TableNameKal are deleted; sync rows are not touched
     ''' here.
     ''' </summary>
     Public Function DeleteByFilterKal(sFilter As String) As Boolean
@@ -923,7 +923,7 @@ Public Class Query_Kalendertermine_eTermin_sync
         Dim bReturn As Boolean = False
 
         Try
-            If dbSet.IsMySQL Then
+            If dbAdressen.IsMySQL Then
                 bReturn = DeleteByFilterMySQLKal(sFilter)
             Else
                 bReturn = DeleteByFilterAccessKal(sFilter)
@@ -940,7 +940,7 @@ Public Class Query_Kalendertermine_eTermin_sync
         Dim bReturn As Boolean = False
 
         Try
-            Using conn As OleDb.OleDbConnection = dbSet.getConnOleDB
+            Using conn As OleDb.OleDbConnection = dbAdressen.getConnOleDB
                 If Not IsNothing(conn) Then
                     Dim sSQL As String
                     ' sFilter is placed into the statement as raw SQL. Values in it must already
@@ -975,7 +975,7 @@ Public Class Query_Kalendertermine_eTermin_sync
         Dim bReturn As Boolean = False
 
         Try
-            Using conn As MySql.Data.MySqlClient.MySqlConnection = dbSet.getConnMySQL
+            Using conn As MySql.Data.MySqlClient.MySqlConnection = dbAdressen.getConnMySQL
                 If Not IsNothing(conn) Then
 
                     Dim sSQL As String = SQL_GetDelStr(TableNameKal, sFilter)

@@ -435,7 +435,7 @@ Public MustInherit Class Tab_Bilder_Base
 		Dim Funcname As String = "Function Tab_Bilder.DeleteByFilter "
 		Dim bRC As Boolean = False
 		Try
-			If dbSet.IsMySQL Then
+			If dbMaterial.IsMySQL Then
 				bRC = DeleteByFilterMySQL(sFilter)
 			Else
 				bRC = DeleteByFilterAccess(sFilter)
@@ -454,7 +454,7 @@ Public MustInherit Class Tab_Bilder_Base
 		Dim Funcname As String = "Function Tab_Bilder.DeleteByFilterMySQL "
 		Dim bRC As Boolean = False
 		Try
-			Dim dbConn As OleDbConnection = dbSet.getConnOleDB
+			Dim dbConn As OleDbConnection = dbMaterial.getConnOleDB
 			If IsNothing(dbConn) Then Return False
 			Using dbConn
 				Dim strCmd As String = "Delete from " & TableName & " where " & sFilter
@@ -486,7 +486,7 @@ Public MustInherit Class Tab_Bilder_Base
 		Dim Funcname As String = "Function Tab_Bilder.DeleteByFilterAccess "
 		Dim bRC As Boolean = False
 		Try
-			Dim dbConn As MySqlConnection = dbSet.getConnMySQL
+			Dim dbConn As MySqlConnection = dbMaterial.getConnMySQL
 			If IsNothing(dbConn) Then Return False
 			Using dbConn
 				Dim strCmd As String = "Delete  from " & TableName & " where " & sFilter

@@ -578,15 +578,15 @@ Public MustInherit Class Tab_INI_Base
     End Function
 
     ''' <summary>
-    ''' Backend and connection come from dbSet here, while reads and writes use dbHWINI. sFilter is
-    ''' raw SQL after WHERE, with no * to % conversion.
+    ''' Backend and connection come from dbHWINI, as for reads and writes. sFilter is raw SQL after
+    ''' WHERE, with no * to % conversion.
     ''' </summary>
     Function DeleteByFilter(sFilter As String) As Boolean
         Dim P As String = "Function Tab_INI.DeleteByFilter "
         Dim rc As Boolean = False
 
         Try
-            If dbSet.IsMySQL Then
+            If dbHWINI.IsMySQL Then
                 rc = DeleteByFilterMySQL(sFilter)
 
             Else
@@ -603,7 +603,7 @@ Public MustInherit Class Tab_INI_Base
         Dim rc As Boolean = False
         Try
 
-            Dim DBCon = dbSet.getConnOleDB
+            Dim DBCon = dbHWINI.getConnOleDB
             If IsNothing(DBCon) Then Exit Function
 
             Using DBCon
@@ -640,7 +640,7 @@ Public MustInherit Class Tab_INI_Base
         Dim rc As Boolean = False
         Try
 
-            Dim DBCon = dbSet.getConnMySQL
+            Dim DBCon = dbHWINI.getConnMySQL
             If IsNothing(DBCon) Then Exit Function
 
             Using DBCon

@@ -420,14 +420,14 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 #Region "Löschen"
 
     ''' <summary>
-    ''' Backend and connection come from dbSet, while reading, inserting and updating use
-    ''' dbAdressen. Returns True whenever the statement ran, even if no row was deleted.
+    ''' Backend and connection come from dbAdressen, as for reading, inserting and updating.
+    ''' Returns True whenever the statement ran, even if no row was deleted.
     ''' </summary>
     Public Function DeleteByFilter(sFilter As String) As Boolean
         Dim cFctName As String = "Function Tab_KalenderTermineMitarbeiter.DeleteByFilter "
         Dim bRet As Boolean = False
         Try
-            If dbSet.IsMySQL Then
+            If dbAdressen.IsMySQL Then
                 bRet = DeleteByFilterMySQL(sFilter)
             Else
                 bRet = DeleteByFilterAccess(sFilter)
@@ -442,7 +442,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
         Dim cFctName As String = "Function Tab_KalenderTermineMitarbeiter.DeleteByFilterMySQL "
         Dim bRet As Boolean = False
         Try
-            Dim conn As OleDb.OleDbConnection = dbSet.getConnOleDB
+            Dim conn As OleDb.OleDbConnection = dbAdressen.getConnOleDB
             If IsNothing(conn) Then Exit Try
             Using (conn)
                 Dim cmdStr = SQL_GetDelStr(TableName, sFilter)
@@ -468,7 +468,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
         Dim cFctName As String = "Function Tab_KalenderTermineMitarbeiter.DeleteByFilterAccess "
         Dim bRet As Boolean = False
         Try
-            Dim conn As MySql.Data.MySqlClient.MySqlConnection = dbSet.getConnMySQL
+            Dim conn As MySql.Data.MySqlClient.MySqlConnection = dbAdressen.getConnMySQL
             If IsNothing(conn) Then Exit Try
             Using (conn)
                 Dim cmdStr = SQL_GetDelStr(TableName, sFilter)

@@ -344,7 +344,7 @@ Public MustInherit Class Tab_ff_ME_Base
         Dim sT As String = "Function Tab_ff_ME.DeleteByFilter "
         Dim bOK As Boolean = False
         Try
-            If dbSet.IsMySQL Then
+            If dbDaten.IsMySQL Then
                 bOK = DeleteByFilterMySQL(sFilter)
             Else
                 bOK = DeleteByFilterAccess(sFilter)
@@ -359,7 +359,7 @@ Public MustInherit Class Tab_ff_ME_Base
         Dim sT As String = "Function Tab_ff_ME.DeleteByFilterMySQL "
         Dim bOK As Boolean = False
         Try
-            Dim conn As OleDb.OleDbConnection = dbSet.getConnOleDB()
+            Dim conn As OleDb.OleDbConnection = dbDaten.getConnOleDB()
             If Not IsNothing(conn) Then
                 Using conn
                     Dim SQL As String = "Delete from " & TableName & " where " & sFilter
@@ -385,7 +385,7 @@ Public MustInherit Class Tab_ff_ME_Base
         Dim sT As String = "Function Tab_ff_ME.DeleteByFilterAccess "
         Dim bOK As Boolean = False
         Try
-            Dim conn As MySqlConnection = dbSet.getConnMySQL()
+            Dim conn As MySqlConnection = dbDaten.getConnMySQL()
             If Not IsNothing(conn) Then
                 Using conn
                     Dim SQL As String = "Delete  from " & TableName & " where " & sFilter

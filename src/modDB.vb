@@ -8,7 +8,7 @@ Imports MySql.Data.MySqlClient
 Public Module modDB
     ''' <summary>
     ''' Creates the global DB object of the group on first use, from the host's connection string
-    ''' of that name. dbSet is made too: the deletes of many tables run on it.
+    ''' of that name. dbSet, the group SET, is made on every call.
     ''' </summary>
     Public Sub DB_Check_Init(sDBGrp As String)
         Select Case UCase(sDBGrp)
