@@ -108,6 +108,7 @@ Public Class Query_Kalendertermine_eTermin_sync
 
             Call ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             Call msgError(ex)
         End Try
 
@@ -125,6 +126,7 @@ Public Class Query_Kalendertermine_eTermin_sync
             Dim sFilter As String = "ID = " & ID
             Call ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             Call msgError(ex)
         End Try
 

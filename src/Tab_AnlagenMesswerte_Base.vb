@@ -197,6 +197,7 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
         Catch ex As Exception
             ' Errors are shown, not thrown. The caller must check NoMatch to tell whether the
             ' record was loaded.
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

@@ -129,6 +129,7 @@ Public MustInherit Class Tab_Anlagen_Base
             Dim sFilter As String = "AnlID = " & Me.AnlID
             ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

@@ -26,7 +26,7 @@ Public MustInherit Class Tab_ArtikelBilder_Base
         Try
             DB_Check_Init(DBGrp)
             Read(_ID)
-        Catch ex As Exception : msgError(ex, "")
+        Catch ex As Exception : NoMatch = True : msgError(ex, "")
         End Try
     End Sub
 

@@ -55,6 +55,7 @@ Public MustInherit Class Tab_ArtikelOMDDocuments_Base
             Dim sFilter = GuidFilter(GUID)
             ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

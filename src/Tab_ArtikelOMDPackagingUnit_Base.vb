@@ -46,6 +46,7 @@ Public MustInherit Class Tab_ArtikelOMDPackagingUnit_Base
             ReadByFilter(sFilter)
 
         Catch ex As Exception
+            NoMatch = True
             modSonst.msgError(ex)
         End Try
     End Sub

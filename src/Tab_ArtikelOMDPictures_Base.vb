@@ -37,6 +37,7 @@ Public MustInherit Class Tab_ArtikelOMDPictures_Base
             Dim sFilter As String = "GUID = '" & Replace(GUID, "'", "''") & "'"
             ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             msgError(ex)
         End Try
     End Sub

@@ -90,6 +90,7 @@ Public MustInherit Class Tab_ArtikelOMD_Base
             ReadByFilter(sFilter)
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

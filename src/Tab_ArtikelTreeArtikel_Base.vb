@@ -47,6 +47,7 @@ Public MustInherit Class Tab_ArtikelTreeArtikel_Base
             ' aus der DB lesen
             ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

@@ -41,6 +41,7 @@ Public MustInherit Class Tab_ArtikelTree_Base
             Dim sFilter As String = "ID = " & ID
             ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             msgError(ex)
         End Try
     End Sub

@@ -164,6 +164,7 @@ Public MustInherit Class Tab_Artikel_Base
             Me.ReadByFilter(sFilter, "")
 
         Catch ex As Exception
+            NoMatch = True
             modSonst.msgError(ex, "")
         End Try
     End Sub

@@ -74,6 +74,7 @@ Public MustInherit Class Tab_Bilder_Base
 			ReadByFilter(sFilter)
 
 		Catch ex As Exception
+			NoMatch = True
 			Call msgError(ex)
 		End Try
 	End Sub

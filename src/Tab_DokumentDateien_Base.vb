@@ -76,6 +76,7 @@ Public MustInherit Class Tab_DokumentDateien_Base
             Dim sFilter As String = "DateiNr = '" & EscapeSqlValue(DateiNr) & "'"
             ReadByFilter(sFilter, "")
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
 

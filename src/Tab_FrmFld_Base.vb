@@ -71,6 +71,7 @@ Public MustInherit Class Tab_FrmFld_Base
             ReadByFilter(strWhere)
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

@@ -53,6 +53,7 @@ Public MustInherit Class Tab_FrmPage_Base
         Catch ex As Exception
             ' Errors are shown to the user, not rethrown; callers must check NoMatch to know
             ' whether the row was loaded.
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

@@ -48,6 +48,7 @@ Public MustInherit Class Tab_Frm_Base
             Dim sFilter As String = "ID = " & ID
             ReadByFilter(sFilter, "")
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

@@ -22,6 +22,7 @@ Public Class Tab_INI
             Var = _Var
             Me.Read(Grp, Var)
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

@@ -192,6 +192,7 @@ Public MustInherit Class Tab_INI_Base
             Dim sFilter As String = "Grp = '" & SqlText(Grp) & "' and Var = '" & SqlText(Var) & "'"
             Me.ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

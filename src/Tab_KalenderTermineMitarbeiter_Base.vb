@@ -57,6 +57,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
             ReadByFilter(sFilter, "")
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
 

@@ -50,6 +50,7 @@ Public MustInherit Class Tab_KalenderTermineSerieExceptions_Base
             ReadByFilter(sFilter)
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
 

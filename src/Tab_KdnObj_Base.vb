@@ -79,6 +79,7 @@ Public MustInherit Class Tab_KdnObj_Base
             Dim sFilter As String = "ObjID = " & ObjID
             ReadByFilter(sFilter, "")
         Catch ex As Exception
+            NoMatch = True
             modSonst.msgError(ex, "")
         End Try
     End Sub

@@ -61,6 +61,7 @@ Public MustInherit Class Tab_Kdn_Base
             sFilter = "Nr = " & Nr
             Call ReadByFilter(sFilter, "")
         Catch ex As Exception
+            NoMatch = True
             Call modSonst.msgError(ex, "")
         End Try
     End Sub

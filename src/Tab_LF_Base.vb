@@ -119,6 +119,7 @@ Public MustInherit Class Tab_LF_Base
             ReadByFilter(sFilter, "")
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
 

@@ -70,6 +70,7 @@ Public MustInherit Class Tab_LF_OMDGrp_Base
             ReadByFilter(Filter)
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex)
         End Try
 

@@ -54,6 +54,7 @@ Public Class Tab_LfZahlAuftragSepa
             Read(Me.ID)
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
 

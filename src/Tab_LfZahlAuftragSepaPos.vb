@@ -47,6 +47,7 @@ Public Class Tab_LfZahlAuftragSepaPos
             PosID = _PosID
             Call Read(PosID)
         Catch ex As Exception
+            NoMatch = True
             Call msgError(ex, "")
         End Try
     End Sub

@@ -41,7 +41,7 @@ Public MustInherit Class Tab_Log_Base
             ' as well, so a\b becomes a\\b.
             Dim sFilter As String = "PNGUID = '" & SqlStr(PNGUID) & "'"
             ReadByFilter(sFilter)
-        Catch ex As Exception : msgError(ex, "")
+        Catch ex As Exception : NoMatch = True : msgError(ex, "")
         End Try
     End Sub
     ' Lese-Operationen -------------------------------------

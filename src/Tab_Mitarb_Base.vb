@@ -63,6 +63,7 @@ Public MustInherit Class Tab_Mitarb_Base
             ReadByFilter(sFilter, "")
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
     End Sub

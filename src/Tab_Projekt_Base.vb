@@ -73,6 +73,7 @@ Public MustInherit Class Tab_Projekt_Base
       sFilter = "ProjektID = " & Me.ProjektID
       Me.ReadByFilter(sFilter)
     Catch ex As Exception
+      NoMatch = True
       msgError(ex)
     End Try
   End Sub

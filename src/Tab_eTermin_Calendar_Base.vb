@@ -26,6 +26,7 @@ Public MustInherit Class Tab_eTermin_Calendar_Base
 			Dim sFilter As String = "CalendarID" & " = " & CalendarID
 			ReadByFilter(sFilter, "")
 		Catch ex As Exception
+			NoMatch = True
 			msgError(ex, "")
 		End Try
 	End Sub

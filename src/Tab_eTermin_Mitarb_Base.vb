@@ -50,6 +50,7 @@ Public MustInherit Class Tab_eTermin_Mitarb_Base
             ReadByFilter(sFilter, "")
 
         Catch ex As Exception
+            NoMatch = True
             Call msgError(ex, "")
         End Try
 

@@ -42,6 +42,7 @@ Public MustInherit Class Tab_eTermin_Sync_Base
       Dim sFilter = "KalID = " & KalID
       ReadByFilter(sFilter)
     Catch ex As Exception
+      NoMatch = True
       modSonst.msgError(ex, "")
     End Try
   End Sub

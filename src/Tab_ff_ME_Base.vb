@@ -37,6 +37,7 @@ Public MustInherit Class Tab_ff_ME_Base
             Dim sFilter As String = "DN_ME = '" & sKey & "'"
             ReadByFilter(sFilter)
         Catch ex As Exception
+            NoMatch = True
             msgError(ex)
         End Try
     End Sub

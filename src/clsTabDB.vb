@@ -231,6 +231,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
             Dim sFilter As String = "feld = '" & SqlText(feld) & "'"
             ReadByFilter(sFilter, "")
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
 
