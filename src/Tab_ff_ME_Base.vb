@@ -286,7 +286,7 @@ Public MustInherit Class Tab_ff_ME_Base
                         " WHERE DN_ME = ?"
                     Using cmd As OleDb.OleDbCommand = New OleDb.OleDbCommand(SQL, conn)
                         cmd.Parameters.Add("@pME", OleDb.OleDbType.VarChar).Value = c_left(pME, 4)
-                        cmd.Parameters.Add("@DN_ME", OleDb.OleDbType.VarChar).Value = DN_ME
+                        cmd.Parameters.Add("@DN_ME", OleDb.OleDbType.VarChar).Value = c_left(DN_ME, 4)
                         Try
                             conn.Open()
                             cmd.ExecuteScalar()
@@ -317,7 +317,7 @@ Public MustInherit Class Tab_ff_ME_Base
                         " WHERE DN_ME = @DN_ME"
                     Using cmd As MySqlCommand = New MySqlCommand(SQL, conn)
                         cmd.Parameters.AddWithValue("@pME", c_left(pME, 4))
-                        cmd.Parameters.AddWithValue("@DN_ME", DN_ME)
+                        cmd.Parameters.AddWithValue("@DN_ME", c_left(DN_ME, 4))
                         Try
                             conn.Open()
                             cmd.ExecuteScalar()

@@ -487,7 +487,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                         ' order of the ? marks in SET and WHERE.
                         command.Parameters.Add("@typ", OleDb.OleDbType.VarChar).Value = (c_left(typ, 50))
                         command.Parameters.Add("@Wert", OleDb.OleDbType.VarChar).Value = (c_left(Wert, 250))
-                        command.Parameters.Add("@feld", OleDb.OleDbType.VarChar).Value = If(feld, "")
+                        command.Parameters.Add("@feld", OleDb.OleDbType.VarChar).Value = c_left(If(feld, ""), 50)
                         Try
                             conn.Open()
                             command.ExecuteScalar()
@@ -522,7 +522,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     Using command As New MySql.Data.MySqlClient.MySqlCommand(SQL, conn)
                         command.Parameters.AddWithValue("@typ", c_left(typ, 50))
                         command.Parameters.AddWithValue("@Wert", c_left(Wert, 250))
-                        command.Parameters.AddWithValue("@feld", If(feld, ""))
+                        command.Parameters.AddWithValue("@feld", c_left(If(feld, ""), 50))
 
                         Try
                             conn.Open()
