@@ -37,7 +37,7 @@ Public Class Cmd08_CraftNote
             ' application uses TLS 1.2 as well.
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
-            Dim sURL As String = Uri.EscapeUriString(mURL & "/" & sPar)
+            Dim sURL As String = mURL & "/" & sPar
             sURL = Uri.EscapeUriString(sURL)  'Sonderzeichen Brandenburgstraße, Straße
 
 
@@ -60,6 +60,7 @@ Public Class Cmd08_CraftNote
                 ' A 204 response has no body, and parsing one would fail, so ret stays Nothing.
                 If response.StatusCode = HttpStatusCode.NoContent Then
                     '204 Antwort: Es gibt keinen Inhalt, der zurückgegeben werden könnte.
+                    response.Close()
                 Else
                     Dim responseText As String = GetResponseText(response)
                     ' The "root" wrapper gives JSON arrays and multi-property objects the single
@@ -104,7 +105,7 @@ Public Class Cmd08_CraftNote
         Try
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
-            Dim sURL As String = Uri.EscapeUriString(mURL & "/" & sPar)
+            Dim sURL As String = mURL & "/" & sPar
             sURL = Uri.EscapeUriString(sURL)  'Sonderzeichen Brandenburgstraße, Straße
 
             Dim http As HttpWebRequest = WebRequest.Create(sURL)
@@ -136,6 +137,7 @@ Public Class Cmd08_CraftNote
                 Dim sc As HttpStatusCode = response.StatusCode
                 If response.StatusCode = HttpStatusCode.NoContent Then
                     '204 Antwort: Es gibt keinen Inhalt, der zurückgegeben werden könnte.
+                    response.Close()
                 Else
                     Dim responseText As String = GetResponseText(response)
                     ret = JsonConvert.DeserializeXmlNode(responseText, "root")

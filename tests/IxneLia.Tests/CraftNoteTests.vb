@@ -28,4 +28,20 @@ Public Class CraftNoteTests
         Assert.Null(NewCmd("falsch").Get_projects())
         Assert.Null(NewCmd().Request_Post("projects", "{""projectType"":""PROJECT""}"))
     End Sub
+
+    <Fact>
+    Public Sub Special_characters_of_the_endpoint_are_escaped_once()
+        Using l As New Net.HttpListener
+            l.Prefixes.Add("http://127.0.0.1:18766/")
+            l.Start()
+            Dim url = Threading.Tasks.Task.Run(Function()
+                                                   Dim ctx = l.GetContext()
+                                                   ctx.Response.Close(Text.Encoding.UTF8.GetBytes("{}"), False)
+                                                   Return ctx.Request.RawUrl
+                                               End Function)
+            Dim cn As New IxneLia.Cmd08_CraftNote With {.mURL = "http://127.0.0.1:18766/api/v1"}
+            cn.Request_Get("projects?street=Brandenburgstraße 1")
+            Assert.Equal("/api/v1/projects?street=Brandenburgstra%C3%9Fe%201", url.Result)
+        End Using
+    End Sub
 End Class
