@@ -286,9 +286,10 @@ Public Class Cmd19_eTermin
                 If item.eTerminID <> "" Then
                     Dim para As String = "?appid=" & item.eTerminID
                     Dim api As apiResult = RestApi_Delete(action, para)
-                    Dim retJson As Appointment_Post_Resp = Appointment_Post_Resp.FromJson(api.sJson)
-                    ' Only a 200 status clears the 'D' mark. Any other answer leaves it in place,
-                    ' so the delete is tried again on the next run.
+                    Dim retJson As Appointment_Post_Resp = If(api.sJson Is Nothing, New Appointment_Post_Resp, Appointment_Post_Resp.FromJson(api.sJson))
+                    ' Only a 200 status clears the 'D' mark. Any other answer, or a failed request,
+                    ' leaves it in place, so the delete is tried again on the next run, and the
+                    ' remaining rows are still sent.
                     If retJson.Status = "200" Then
                         item.eTerminSyncMaster = "ZENDAVIO"
                         item.eTerminSyncTime = Now
