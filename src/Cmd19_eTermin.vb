@@ -242,6 +242,11 @@ Public Class Cmd19_eTermin
                     post.calendarid = put.calendarid
                     post.calendarname = put.calendarname
                     post.notes = put.notes
+                    post.street = put.street
+                    post.zip = put.zip
+                    post.city = put.city
+                    post.lastname = put.lastname
+                    post.phone = put.phone
                     result = Exp_Appointment_Post(termin, post)
                 Else
                     ' Any other error is shown to the user. The sync fields stay untouched, so the
