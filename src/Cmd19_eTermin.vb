@@ -610,12 +610,13 @@ Public Class Cmd19_eTermin
             Dim api As apiResult = RestApi_Get(action, para, "")
             Dim apList As New List(Of Calender_Get_Resp.CalendarItem)
             apList = System.Text.Json.JsonSerializer.Deserialize(Of List(Of Calender_Get_Resp.CalendarItem))(api.sJson)
-            ' An empty list leaves the stored calendars unchanged. Otherwise the whole table is
-            ' cleared and rebuilt from the response. A failed request leaves no JSON to parse; the
-            ' deserializer throws, and isOK stays False.
+            ' An empty list leaves the stored calendars unchanged. Otherwise a read of all
+            ' calendars (ID 0) clears the whole table and rebuilds it from the response, while a
+            ' read of one calendar updates or adds that one only. A failed request leaves no JSON
+            ' to parse; the deserializer throws, and isOK stays False.
             If apList.Count <> 0 Then
                 Dim term As New Tab_eTermin_Calendar
-                term.DeleteByFilter("")
+                If calendarid = 0 Then term.DeleteByFilter("")
                 For Each calendar As Calender_Get_Resp.CalendarItem In apList
                     Dim termin As New Tab_eTermin_Calendar(calendar.CalendarID)
                     If termin.NoMatch Then

@@ -62,10 +62,11 @@ Public Class ETerminTests
         Sql("DELETE FROM eTermin_Calendar")
         Sql("INSERT INTO eTermin_Calendar VALUES (555, 'alt')")
         Assert.True(Cmd19_eTermin.eTermin_CalendarGet(0).isOK)
-        Assert.Equal("101 Monteur Meier", Sql("SELECT GROUP_CONCAT(CalendarID, ' ', CalendarName) FROM eTermin_Calendar"))
-        Assert.True(Cmd19_eTermin.eTermin_CalendarGet(Kal).isOK)
+        Assert.Equal("101 Monteur Meier,102 Büro", Sql("SELECT GROUP_CONCAT(CalendarID, ' ', CalendarName ORDER BY CalendarID) FROM eTermin_Calendar"))
+        Sql("UPDATE eTermin_Calendar SET CalendarName = 'alt' WHERE CalendarID = @p0", Kal)
+        Assert.True(Cmd19_eTermin.eTermin_CalendarGet(Kal).isOK)    ' one calendar read: the others stay
         Assert.False(Cmd19_eTermin.eTermin_CalendarGet(999).isOK)   ' an empty list leaves the table alone
-        Assert.Equal("101 Monteur Meier", Sql("SELECT GROUP_CONCAT(CalendarID, ' ', CalendarName) FROM eTermin_Calendar"))
+        Assert.Equal("101 Monteur Meier,102 Büro", Sql("SELECT GROUP_CONCAT(CalendarID, ' ', CalendarName ORDER BY CalendarID) FROM eTermin_Calendar"))
     End Sub
 
     <Fact>
@@ -144,10 +145,26 @@ Public Class ETerminTests
 
     <Fact>
     Public Sub A_PUT_answered_404_posts_the_appointment_again()
+        Sql("DELETE FROM Auftrag WHERE Nr = 990202")
+        Sql("INSERT INTO Auftrag (Nr, ObjName1, `ObjStraße`, `ObjS-PLZ`, `ObjS-Ort`, ObjTel1) VALUES (990202, 'Bäckerei Kunz', 'Ringstr. 1', '10115', 'Berlin', '030 2')")
         Dim id = Termin("Online verschwunden", Date.Today.AddDays(1).AddHours(8), Nothing, "999999", "unbekannt")
+        Sql("UPDATE KalenderTermine SET Belegart = 'Auftrag', BelegNr = 990202 WHERE ID = @p0", id)
         Call New Cmd19_eTermin().Exp_Appointment(Kal, "Monteur Meier", Mitarb)
         Assert.Equal("ZENDAVIO", Wert("eTerminSyncMaster", id))
-        Assert.Contains(OnlineListe(), Function(a) a.ExternalID = CStr(Wert("eTerminExternalID", id)) AndAlso CStr(a.ID) = CStr(Wert("eTerminID", id)))
+        Dim a = OnlineListe().Single(Function(x) x.ExternalID = CStr(Wert("eTerminExternalID", id)) AndAlso CStr(x.ID) = CStr(Wert("eTerminID", id)))
+        Assert.Equal("Bäckerei Kunz" & vbCrLf & "Ringstr. 1" & vbCrLf & "10115 Berlin" & vbCrLf & "030 2", a.GetAdresse())   ' the site address goes along
+    End Sub
+
+    <Fact>
+    Public Sub A_failed_DELETE_keeps_its_mark_and_the_next_row_is_still_deleted()
+        Dim d = Date.Today.AddDays(1).AddHours(8)
+        Dim schonWeg = Termin("Online schon weg", d, "D", "999999", "unbekannt")
+        Dim gebucht = Online("Lokal gelöscht", d)
+        Dim weg = Termin("Lokal gelöscht", d, "D", CStr(gebucht.IID), gebucht.ID)
+        Call New Cmd19_eTermin().Exp_Appointment_Del(Mitarb)                             ' 999999: the service answers 404
+        Assert.Equal("D", Wert("eTerminSyncMaster", schonWeg))
+        Assert.Equal("ZENDAVIO", Wert("eTerminSyncMaster", weg))
+        Assert.DoesNotContain(OnlineListe(), Function(a) a.ID = gebucht.IID)
     End Sub
 
     <Fact>
